@@ -1,0 +1,50 @@
+Partial Class Form1
+    Inherits StudioForm
+
+    Friend WithEvents AyudaToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContenidoToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ÍndiceToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BuscarToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents AcercadeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
+    Friend WithEvents NuevoToolStripButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents AbrirToolStripButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents GuardarToolStripButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ImprimirToolStripButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents toolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents CortarToolStripButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents CopiarToolStripButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents PegarToolStripButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents toolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents AyudaToolStripButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsBarraprogreso As System.Windows.Forms.ToolStripProgressBar
+    Friend WithEvents fbd_ne As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents TreeNodeImageList As System.Windows.Forms.ImageList
+    Friend WithEvents CalcularCoeficienteDeDifusiónToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsslNotificacion As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents tsbCalcular As System.Windows.Forms.ToolStripButton
+    Friend WithEvents NuevaSelecciónDePuntosToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NuevoPatrónToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NuevoNúcleoToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SecuenciasPropiasToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ViscosidadToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GestiónDeDatosToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ZedGraphControl1 As ModernPlotControl
+    Friend WithEvents gpbExperimentos As System.Windows.Forms.GroupBox
+    Friend WithEvents tsbAñadirPuntos As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbSeleccionarNuevosPuntos As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonPatron As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonGestBBDD As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButtonViscosidad As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator9 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripButtonSecueciaPropia As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripButtonNucleo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripStatusLabel3 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ConfiguraciónToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DaoNUBEToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents FillWithStrings As System.Windows.Forms.CheckBox
+    Friend WithEvents PanelCargar As System.Windows.Forms.Panel
+End Class

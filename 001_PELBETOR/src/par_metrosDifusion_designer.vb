@@ -1,0 +1,4 @@
+Partial Class parámetrosDifusion
+    Inherits StudioForm
+
+End Class
