@@ -230,7 +230,7 @@ Public Module AccessToSqliteMigrator
         ' becomes INTEGER PRIMARY KEY, because SQLite requires exactly that declared type for a
         ' rowid alias. Original key values are still inserted explicitly, so identifiers are
         ' preserved.
-        Return table.Columns.Count(Function(item) item.IsPrimaryKey) = 1 AndAlso column.IsPrimaryKey AndAlso column.IsAutoIncrement AndAlso (column.ClrType Is GetType(Integer) OrElse column.ClrType Is GetType(Long))
+        Return table.Columns.Where(Function(item) item.IsPrimaryKey).Count() = 1 AndAlso column.IsPrimaryKey AndAlso column.IsAutoIncrement AndAlso (column.ClrType Is GetType(Integer) OrElse column.ClrType Is GetType(Long))
     End Function
 
     Private Function CopyTable(source As OleDbConnection, destination As SQLiteConnection, transaction As SQLiteTransaction, schema As LegacyTableSchema) As LegacyMigrationTableReport
@@ -375,7 +375,7 @@ Public Module AccessToSqliteMigrator
         ' counts. The caller's list is sorted in place.
         hashes.Sort(StringComparer.Ordinal)
         Using sha = SHA256.Create()
-            For Each hash In hashes
+            For Each hash As String In hashes
                 ' Each row hash is ended with a newline so adjacent hashes cannot run together. An
                 ' empty table yields the hash of empty input.
                 Dim bytes = Encoding.ASCII.GetBytes(hash & Convert.ToChar(10))

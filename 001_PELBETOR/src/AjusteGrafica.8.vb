@@ -69,7 +69,7 @@ Partial Public Class ajusteGrafica
                     gfx.DrawString(Now.ToShortDateString.ToString, Fuente, XBrushes.Black, calculoPosicion(50, 100, 20, 0, 1, 0, 370), XStringFormats.Center)
                 End If
 
-                gfx.DrawImage(My.Resources.LogotipoPelbeTorPequeño, calculoPosicion(40, 80, 0, 0, 0, 0, 0))
+                gfx.DrawImage(ToXImage(My.Resources.LogotipoPelbeTorPequeño), calculoPosicion(40, 80, 0, 0, 0, 0, 0))
 
                 'defino la fuentes
                 Dim fuenteTitulo As XFont = New XFont("Verdana", 14, XFontStyle.Bold) 'Tamaño de la fuente
@@ -97,7 +97,7 @@ Partial Public Class ajusteGrafica
 
                 CoordenadaY = CoordenadaY + stepx
 
-                Dim grafica As XImage = CType(zgcGrafica.GetImage(), XImage) 'Codigo de la grafica para convertir a Ximage y poder meterlo dentro
+                Dim grafica As XImage = ToXImage(zgcGrafica.GetImage()) 'Codigo de la grafica para convertir a Ximage y poder meterlo dentro
 
                 Dim ancho As Integer = 430
                 ' The height keeps a 250:140 ratio to the width. With ancho 430 it is 240.8

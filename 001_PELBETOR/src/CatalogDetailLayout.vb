@@ -85,7 +85,7 @@ Friend Module CatalogDetailLayout
         ' pins it to the control. The moved controls then keep the form's CurrencyManager, and
         ' with it the current position, after they leave the form.
         navigator.BindingContext = navigator.BindingContext
-        For Each input In inputs
+        For Each input As TextBox In inputs
             input.BindingContext = input.BindingContext
         Next
 

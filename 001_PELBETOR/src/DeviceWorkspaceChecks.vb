@@ -207,9 +207,9 @@ Public Module DeviceWorkspaceChecks
 	End Function
 
 	Private Function Digest(filename As String) As String
-		Using sha256 = SHA256.Create()
+		Using hasher = SHA256.Create()
 			' Upper-case hex SHA-256 of the whole file, 64 characters.
-			Return BitConverter.ToString(sha256.ComputeHash(File.ReadAllBytes(filename))).Replace("-", "")
+			Return BitConverter.ToString(hasher.ComputeHash(File.ReadAllBytes(filename))).Replace("-", "")
 		End Using
 	End Function
 

@@ -22,7 +22,7 @@ Partial Public Class Form1
 
     Dim bl_AcabadeArrancar As Boolean = True
 
-    Dim bl_YahepasadoAgregarExperimento As Boolean = False
+    Friend bl_YahepasadoAgregarExperimento As Boolean = False
 
     Dim numero_ajustegrafica As Integer = 0
 
@@ -705,7 +705,7 @@ Partial Public Class Form1
     Dim contador_pseleccionado As Integer = 0
     Dim bl_puntoEncontrado As Boolean = False
 
-    Dim bl_CalcularCDifusion As Boolean = False
+    Friend bl_CalcularCDifusion As Boolean = False
 
     Dim experimentoactual As Integer = 0
 

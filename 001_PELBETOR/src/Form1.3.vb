@@ -10,7 +10,6 @@ Partial Public Class Form1
 
     ' Instancia del objeto coordenadas para acceso a las coordenadas de las gráficas
 
-    Private Declare Function GetAsyncKeyState Lib "user32" (ByVal vkey As Integer) As Short
     '#1r binario con la señal
     Private Sub leer_1r(ByVal d_1r As String)
         Try
@@ -278,6 +277,21 @@ Partial Public Class Form1
 
 
     End Sub
+
+    ''' <summary>
+    ''' Records the spectrum sample under the cursor, which the double-click then selects, and
+    ''' shows its position and intensity. Only the spectrum itself (the first curve) is picked.
+    ''' </summary>
+    Private Function ZedGraphControl1_PointValueEvent(ByVal sender As ZedGraphControl, ByVal pane As GraphPane, ByVal curve As CurveItem, ByVal iPt As Integer) As String Handles ZedGraphControl1.PointValueEvent
+        Dim punto As PointPair = curve(iPt)
+        If pane.CurveList.IndexOf(curve) = 0 Then
+            iPunto = iPt
+            valor_x = punto.X
+            valor_y = punto.Y
+            bl_puntoEncontrado = True
+        End If
+        Return String.Format(Globalization.CultureInfo.CurrentCulture, "δ {0:F4} ppm · I {1:G6}", punto.X, punto.Y)
+    End Function
 
     Private Sub ZedGraphControl1_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ZedGraphControl1.MouseDoubleClick
 

@@ -450,16 +450,12 @@ Partial Public Class Form1
 
     Private Sub ToolStripMenuItem2_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripMenuItem2.Click
 
-        Dim frmsobreNosotros As sobreNosotros = New sobreNosotros
-        AddOwnedForm(frmsobreNosotros)
-        frmsobreNosotros.Show()
+        LegacyHelp.ShowAbout(Me)
     End Sub
 
     Private Sub ToolStripMenuItem3_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripMenuItem3.Click
 
-        Dim formActualizador As actualizarPELBETOR = New actualizarPELBETOR
-        AddOwnedForm(formActualizador)
-        formActualizador.Show()
+        LegacyHelp.ShowAbout(Me)
     End Sub
 
     ''' <summary>

@@ -190,6 +190,34 @@ Partial Public Class Form1
     End Function
 
     ''' <summary>
+    ''' The catalogue buttons keep their own Click handlers; this one only closes the drop-down
+    ''' they now sit in, so it never hides the window just opened.
+    ''' </summary>
+    Private Sub CatalogueAction_Click(sender As Object, e As EventArgs)
+        Dim dropDown = TryCast(DirectCast(sender, ToolStripItem).Owner, ToolStripDropDown)
+        If dropDown IsNot Nothing Then dropDown.Close()
+    End Sub
+
+    Private Sub ShowSmallMoleculesWorkbench_Click(sender As Object, e As EventArgs)
+        Dim workbench As New SmallMoleculeWorkbench(WorkspaceCaption("es", "en", "de") = "es")
+        workbench.Show(Me)
+    End Sub
+
+    ''' <summary>
+    ''' This edition has no local projection viewer and provides no saved projection, so the
+    ''' command opens the guide's page that says so.
+    ''' </summary>
+    Private Sub ShowMwosyProjection_Click(sender As Object, e As EventArgs)
+        LegacyHelp.ShowTopic(Me, "export")
+    End Sub
+
+    Private Sub WorkspaceWelcomeState_Changed(sender As Object, e As EventArgs)
+        For Each importButton As Control In Controls.Find("WorkspaceWelcomeImport", True)
+            importButton.Enabled = NuevoToolStripButton2.Enabled
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Dibuja la portada del área central cuando aún no hay trabajo activo. No sustituye
     ''' el espectro, sino que orienta sobre los tres pasos y la primera acción útil.
     ''' </summary>

@@ -17,7 +17,7 @@ Imports ZedGraph
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class Form1
-    Inherits PelbeTor.SmallMolecules.StudioForm
+    Inherits StudioForm
 
 #Region "Variables"
     ' ------Variables obligadas para realizar exportar a Excel-----------'

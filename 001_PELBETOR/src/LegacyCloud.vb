@@ -233,18 +233,18 @@ Public Module LegacyCloud
         End If
 
         Try
-            Dim document As New Xml.XmlDocument() With {
+            Dim document As New System.Xml.XmlDocument() With {
                 .XmlResolver = Nothing
             }
-            Dim settings As New Xml.XmlReaderSettings With {
-                .DtdProcessing = Xml.DtdProcessing.Prohibit,
+            Dim settings As New System.Xml.XmlReaderSettings With {
+                .DtdProcessing = System.Xml.DtdProcessing.Prohibit,
                 .XmlResolver = Nothing
             }
-            Using reader As Xml.XmlReader = Xml.XmlReader.Create(Path.GetFullPath(appConfigPath), settings)
+            Using reader As System.Xml.XmlReader = System.Xml.XmlReader.Create(Path.GetFullPath(appConfigPath), settings)
                 document.Load(reader)
             End Using
-            Dim node As Xml.XmlNode = Nothing
-            For Each candidate As Xml.XmlNode In document.SelectNodes("/configuration/connectionStrings/add")
+            Dim node As System.Xml.XmlNode = Nothing
+            For Each candidate As System.Xml.XmlNode In document.SelectNodes("/configuration/connectionStrings/add")
                 If candidate.Attributes("name") IsNot Nothing AndAlso candidate.Attributes("name").Value = DefaultConfigurationKey Then
                     node = candidate
                 End If

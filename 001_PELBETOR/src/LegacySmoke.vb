@@ -258,10 +258,10 @@ Public Module LegacySmoke
             Progress(outputDirectory, phase)
             checks.Add(ScreenAuditChecks.Run(mainForm, Path.Combine(outputDirectory, "screen-audit")))
             Progress(outputDirectory, "expanded local help and contextual routes")
-            Dim helpChecks = HelpChecks.Run(Path.Combine(outputDirectory, "help"))
+            Dim helpResult = HelpChecks.Run(Path.Combine(outputDirectory, "help"))
             ' The result is an anonymous-typed object, so passed is read through reflection.
-            Check(Convert.ToBoolean(helpChecks.GetType().GetProperty("passed").GetValue(helpChecks, Nothing)), "Expanded local help contracts")
-            checks.Add(helpChecks)
+            Check(Convert.ToBoolean(helpResult.GetType().GetProperty("passed").GetValue(helpResult, Nothing)), "Expanded local help contracts")
+            checks.Add(helpResult)
 
             ' This interim report and the progress lines around the viewer show how far the run
             ' got if the viewer's constructor, Show or message pump stalls the process.

@@ -156,7 +156,7 @@ Module LicenciaXML
 
     Public Sub Crear_id_prueba(ByVal n_serie As String, ByVal f_inico As DateTime, ByVal f_fin As DateTime)
 
-        Using connection As New MySql.Data.MySqlClient.MySqlConnection(Configuration.ConfigurationManager.ConnectionStrings(servidor).ToString)
+        Using connection As New MySql.Data.MySqlClient.MySqlConnection(System.Configuration.ConfigurationManager.ConnectionStrings(servidor).ToString)
 
             Dim Select_df_prueba As String = "Select * from df_prueba ORDER BY id_prueb DESC LIMIT 0,1"
 
@@ -231,7 +231,7 @@ Module LicenciaXML
 
         Dim table As New DataTable()
 
-        Using connection As New MySql.Data.MySqlClient.MySqlConnection(Configuration.ConfigurationManager.ConnectionStrings(servidor).ToString)
+        Using connection As New MySql.Data.MySqlClient.MySqlConnection(System.Configuration.ConfigurationManager.ConnectionStrings(servidor).ToString)
 
             Dim Select_df_prueba As String = "Select  * from df_prueba  where numero_prueba = @numero_prueba"
 
@@ -276,7 +276,7 @@ Module LicenciaXML
         Dim table As New DataTable()
 
         Try
-            Using connection As New MySql.Data.MySqlClient.MySqlConnection(Configuration.ConfigurationManager.ConnectionStrings(servidor).ToString)
+            Using connection As New MySql.Data.MySqlClient.MySqlConnection(System.Configuration.ConfigurationManager.ConnectionStrings(servidor).ToString)
 
                 Dim Select_df_prueba As String = "Select  * from df_prueba  where Host_name = @host_name OR MAC = @mac"
 
@@ -337,7 +337,7 @@ Module LicenciaXML
 
         Dim table As New DataTable()
 
-        Using connection As New MySql.Data.MySqlClient.MySqlConnection(Configuration.ConfigurationManager.ConnectionStrings(servidor).ToString)
+        Using connection As New MySql.Data.MySqlClient.MySqlConnection(System.Configuration.ConfigurationManager.ConnectionStrings(servidor).ToString)
 
             Dim Select_df_prueba As String = "Select  * from df_prueba  where numero_prueba = @numero_prueba OR Host_name = @host_name OR MAC = @mac"
 

@@ -206,7 +206,7 @@ Public Module ModernPlotChecks
                     Ensure(image.Width >= 800 AndAlso image.Height >= 500,
                            "Modern PNG export has the requested chart size")
                     image.Save(Path.Combine(outputDirectory, "modern-oxyplot-zoom.png"),
-                               ImageFormat.Png)
+                               System.Drawing.Imaging.ImageFormat.Png)
                 End Using
                 Pump(chart)
                 Ensure(Math.Abs(chart.PlotView.Model.DefaultXAxis.ActualMinimum -
@@ -302,7 +302,7 @@ Public Module ModernPlotChecks
                 Using image = chart.GetImage()
                     image.Save(Path.Combine(outputDirectory,
                                             "modern-oxyplot-spectrum.png"),
-                               ImageFormat.Png)
+                               System.Drawing.Imaging.ImageFormat.Png)
                 End Using
                 form.Close()
                 ' Reached only when every check passed, because any failing check throws. The

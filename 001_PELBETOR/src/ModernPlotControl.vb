@@ -127,10 +127,10 @@ Partial Public Class ModernPlotControl
             ' The model is rebuilt on every sync, so these markers are added fresh each time and
             ' never pile up.
             For Each x As Double In appliedScale.Above
-                model.Annotations.Add(New TextAnnotation() With {.Text = "▲", .TextPosition = New DataPoint(x, appliedScale.High), .TextVerticalAlignment = VerticalAlignment.Top, .StrokeThickness = 0})
+                model.Annotations.Add(New TextAnnotation() With {.Text = "▲", .TextPosition = New OxyPlot.DataPoint(x, appliedScale.High), .TextVerticalAlignment = VerticalAlignment.Top, .StrokeThickness = 0})
             Next
             For Each x As Double In appliedScale.Below
-                model.Annotations.Add(New TextAnnotation() With {.Text = "▼", .TextPosition = New DataPoint(x, appliedScale.Low), .TextVerticalAlignment = VerticalAlignment.Bottom, .StrokeThickness = 0})
+                model.Annotations.Add(New TextAnnotation() With {.Text = "▼", .TextPosition = New OxyPlot.DataPoint(x, appliedScale.Low), .TextVerticalAlignment = VerticalAlignment.Bottom, .StrokeThickness = 0})
             Next
         End If
         ' appliedScale cannot be Nothing here, because the block above fills it on first use.
@@ -459,7 +459,7 @@ Partial Public Class ModernPlotControl
 
                 For i As Integer = 0 To curve.NPts - 1
                     Dim point = curve(i)
-                    series.Points.Add(New DataPoint(point.X, point.Y))
+                    series.Points.Add(New OxyPlot.DataPoint(point.X, point.Y))
                     dataFingerprint = FoldFingerprint(dataFingerprint, point.X)
                     dataFingerprint = FoldFingerprint(dataFingerprint, point.Y)
                 Next
@@ -611,10 +611,10 @@ Partial Public Class ModernPlotControl
                           CSng(axisY.Transform(y)))
     End Function
 
-    Public Function ClientToData(location As PointF) As DataPoint
-        If axisX Is Nothing OrElse axisY Is Nothing Then Return DataPoint.Undefined
+    Public Function ClientToData(location As PointF) As OxyPlot.DataPoint
+        If axisX Is Nothing OrElse axisY Is Nothing Then Return OxyPlot.DataPoint.Undefined
 
-        Return New DataPoint(axisX.InverseTransform(location.X),
+        Return New OxyPlot.DataPoint(axisX.InverseTransform(location.X),
                              axisY.InverseTransform(location.Y))
     End Function
 
@@ -648,6 +648,19 @@ Partial Public Class ModernPlotControl
             Next
         Next
         Return curveIndex >= 0
+    End Function
+
+    ''' <summary>
+    ''' Raises the ZedGraph PointValueEvent for the original sample within 18 pixels of the
+    ''' location, as ZedGraph itself does on hover, and returns the handlers' text ("" when no
+    ''' sample is near or no handler answers).
+    ''' </summary>
+    Public Function DescribeNearestOriginalPoint(location As PointF) As String
+        Dim curveIndex, pointIndex As Integer
+        If Not FindNearestOriginalPoint(location, 18, curveIndex, pointIndex) Then Return ""
+        Dim handler = TryCast(originalPointEvent.GetValue(Me), [Delegate])
+        If handler Is Nothing Then Return ""
+        Return If(TryCast(handler.DynamicInvoke(Me, GraphPane, GraphPane.CurveList(curveIndex), pointIndex), String), "")
     End Function
 
     Private Sub ModernMouseMove(sender As Object, e As MouseEventArgs)

@@ -338,7 +338,7 @@ Friend Module NativeFitSelectionChecks
         End Try
         ' This runs after Finally, so the hashes are compared once the fit window is disposed and
         ' Form1 is restored.
-        For Each hash In inputs
+        For Each hash As Dictionary(Of String, Object) In inputs
             Check(FileHash(CStr(hash("file"))) = CStr(hash("sha256")), "Real native input remains byte-identical after the native command", checks)
         Next
 

@@ -24,7 +24,7 @@ Partial Public Class parámetrosDifusion
     Private Sub AExcelToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AExcelToolStripMenuItem.Click
         Try
             'If the user has no Excel installed, we invite him to do it
-            If System.Type.GetTypeFromProgID("Excel.Application") Is Nothing Then
+            If ExcelApplicationType() Is Nothing Then
                 MessageBox.Show("No se puede mostrar el informe. Por favor, instale Microsoft Excel.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Else
                 Dim webinterface As New opcionesInformeDifusion

@@ -287,7 +287,7 @@ Friend Module SavedReportNumberChecks
             Application.DoEvents()
 
             ' This mimics legacy child controls whose infrastructure never registers them.
-            Dim historicalLabel As New Label() With {.Text = "Unregistered legacy child", .Visible = True}
+            Dim historicalLabel As New System.Windows.Forms.Label() With {.Text = "Unregistered legacy child", .Visible = True}
             plot.Controls.Add(historicalLabel)
 
             For Each width In {560, 900}

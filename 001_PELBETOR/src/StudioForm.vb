@@ -24,8 +24,8 @@ Public Class StudioForm
     ''' </summary>
     Private Shared ReadOnly BufferProperty As PropertyInfo = GetType(Control).GetProperty("DoubleBuffered", BindingFlags.Instance Or BindingFlags.NonPublic)
     ''' <summary>
-    ''' This is the non-public CreateControl(Boolean) overload. If the runtime has no such overload,
-    ''' this is Nothing and showing the form throws.
+    ''' This is the non-public CreateControl(Boolean) overload. If the runtime has no such overload
+    ''' (Mono), this is Nothing and the public CreateControl() is used instead.
     ''' </summary>
     Private Shared ReadOnly CreateHiddenControls As MethodInfo = GetType(Control).GetMethod("CreateControl", BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {GetType(Boolean)}, Nothing)
 
@@ -85,15 +85,16 @@ Public Class StudioForm
     Protected Overrides Sub SetVisibleCore(ByVal value As Boolean)
         ' Create the child controls before the form is first shown.
         If value AndAlso Not prepared AndAlso Not creatingHiddenControls AndAlso Not DesignMode AndAlso LicenseManager.UsageMode <> LicenseUsageMode.Designtime Then
-            If CreateHiddenControls Is Nothing Then
-                Throw New NotSupportedException("No se encuentra el ciclo de creación de controles de .NET Framework 4.8.")
-            End If
             ' The flag makes a SetVisibleCore call reached during this creation go straight to the
             ' base.
             creatingHiddenControls = True
             Try
                 ' True asks for child controls to be created even while they are still hidden.
-                CreateHiddenControls.Invoke(Me, New Object() {True})
+                If CreateHiddenControls Is Nothing Then
+                    CreateControl()
+                Else
+                    CreateHiddenControls.Invoke(Me, New Object() {True})
+                End If
             Finally
                 creatingHiddenControls = False
             End Try

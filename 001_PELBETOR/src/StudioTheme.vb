@@ -14,6 +14,8 @@ Module StudioTheme
     Friend ReadOnly Background As Color = Color.FromArgb(242, 246, 250)
     Friend ReadOnly BorderColor As Color = Color.FromArgb(220, 229, 238)
     Friend ReadOnly SoftAccent As Color = Color.FromArgb(228, 244, 245)
+    Friend ReadOnly BorderStrong As Color = Color.FromArgb(150, 169, 189)
+    Friend ReadOnly AccentDim As Color = Color.FromArgb(102, 172, 180)
     Private ReadOnly StyledGrids As New HashSet(Of DataGridView)()
     Private ReadOnly StyledTabs As New HashSet(Of TabControl)()
     ''' <summary>
@@ -181,6 +183,21 @@ Module StudioTheme
             End Using
         End If
     End Sub
+
+    ''' <summary>
+    ''' The largest size, from the base font's down to minimumSize in half points, at which the
+    ''' text fits the width on one line; minimumSize when none fits.
+    ''' </summary>
+    Friend Function FitFont(text As String, baseFont As Font, width As Integer, minimumSize As Single) As Font
+        Dim size = baseFont.Size
+        Do While size > minimumSize
+            Using candidate As New Font(baseFont.FontFamily, size, baseFont.Style)
+                If TextRenderer.MeasureText(text, candidate).Width <= width Then Exit Do
+            End Using
+            size -= 0.5F
+        Loop
+        Return New Font(baseFont.FontFamily, Math.Max(size, minimumSize), baseFont.Style)
+    End Function
 
     Friend Sub StyleInput(control As Control, Optional readOnlyValue As Boolean = False)
         ' Metric-tagged controls keep their own font and only get the accent colour and a

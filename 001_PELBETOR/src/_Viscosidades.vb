@@ -65,8 +65,8 @@ Public Class _Viscosidades
         dgvViscosidades.Columns(4).HeaderText = "C"
         dgvViscosidades.Columns(5).HeaderText = "D"
 
-        dgvViscosidades.Columns(6).HeaderText = "Temperature max"
-        dgvViscosidades.Columns(7).HeaderText = "Temperature min"
+        dgvViscosidades.Columns(6).HeaderText = "Temperature min"
+        dgvViscosidades.Columns(7).HeaderText = "Temperature max"
         dgvViscosidades.Columns(8).HeaderText = "Equation Type"
         dgvViscosidades.Columns(9).HeaderText = "Base"
 

@@ -87,14 +87,14 @@ Partial Public Class ajusteGrafica
         Return metricsLayout
     End Function
 
-    Private Function FitMetric(ByVal caption As String, ByRef value As Label) As Panel ' A fixed caption row protects the smaller value from clipping.
+    Private Function FitMetric(ByVal caption As String, ByRef value As System.Windows.Forms.Label) As Panel ' A fixed caption row protects the smaller value from clipping.
         Dim metricPanel As New TableLayoutPanel() With {.Dock = DockStyle.Fill, .BackColor = Color.FromArgb(239, 247, 249), .Padding = New Padding(8, 5, 8, 5), .Margin = New Padding(4, 0, 4, 6), .ColumnCount = 1, .RowCount = 2}
         metricPanel.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 100)) : metricPanel.RowStyles.Add(New RowStyle(SizeType.Absolute, 22)) : metricPanel.RowStyles.Add(New RowStyle(SizeType.Percent, 100))
         Dim metricNumber As String = fitStudioMetrics.Controls.Count.ToString(CultureInfo.InvariantCulture)
         ' The label is stored through the ByRef argument, so the caller's field points at the
         ' label placed in the panel.
-        value = New Label() With {.Name = "FitMetricValue" & metricNumber, .AccessibleName = caption, .Text = "—", .Dock = DockStyle.Fill, .ForeColor = StudioTheme.Accent, .Font = New Font("Segoe UI Semibold", 19), .TextAlign = ContentAlignment.MiddleCenter, .AutoEllipsis = True, .MinimumSize = New Size(0, 36), .Margin = New Padding(0), .Tag = "studio:metric-value"}
-        Dim captionLabel As New Label() With {.Name = "FitMetricCaption" & metricNumber, .Text = caption, .Dock = DockStyle.Fill, .ForeColor = StudioTheme.Muted, .Font = New Font("Segoe UI", 10.5F), .AutoEllipsis = True, .TextAlign = ContentAlignment.MiddleCenter, .Margin = New Padding(0), .Tag = "studio:metric-caption"}
+        value = New System.Windows.Forms.Label() With {.Name = "FitMetricValue" & metricNumber, .AccessibleName = caption, .Text = "—", .Dock = DockStyle.Fill, .ForeColor = StudioTheme.Accent, .Font = New Font("Segoe UI Semibold", 19), .TextAlign = ContentAlignment.MiddleCenter, .AutoEllipsis = True, .MinimumSize = New Size(0, 36), .Margin = New Padding(0), .Tag = "studio:metric-value"}
+        Dim captionLabel As New System.Windows.Forms.Label() With {.Name = "FitMetricCaption" & metricNumber, .Text = caption, .Dock = DockStyle.Fill, .ForeColor = StudioTheme.Muted, .Font = New Font("Segoe UI", 10.5F), .AutoEllipsis = True, .TextAlign = ContentAlignment.MiddleCenter, .Margin = New Padding(0), .Tag = "studio:metric-caption"}
         metricPanel.Controls.Add(captionLabel, 0, 0) : metricPanel.Controls.Add(value, 0, 1)
         Return metricPanel
     End Function
@@ -230,7 +230,7 @@ Partial Public Class ajusteGrafica
             End If
             ' A left pane narrower than 640 px uses 16.5 pt values and tighter padding.
             Dim valueSmall As Boolean = fitStudioSplit.Panel1.ClientSize.Width < 640, valueSize As Single = If(valueSmall, 16.5F, 19F)
-            For Each value As Label In {fitStudioSlope, fitStudioIntercept, fitStudioCorrelation, fitStudioIncluded}
+            For Each value As System.Windows.Forms.Label In {fitStudioSlope, fitStudioIntercept, fitStudioCorrelation, fitStudioIncluded}
                 If Not value Is Nothing Then
                     ' A new font is created only when the size actually changes.
                     If Math.Abs(value.Font.SizeInPoints - valueSize) > 0.1F Then value.Font = New Font("Segoe UI Semibold", valueSize)

@@ -7,7 +7,6 @@ Imports ZedGraph
 Partial Public Class ajusteGrafica
     Inherits StudioForm
 
-    Private Declare Function GetAsyncKeyState Lib "user32" (ByVal vkey As Integer) As Short
 
     ''' <summary>
     ''' The flag is only ever set here, never cleared. It is set only while none of the first four

@@ -34,8 +34,8 @@ Partial Public Class ajusteGrafica
                 If celdaTipo.Value = "Lineal" Then
                     'ajuste lineal
                     Dim pl_puntosPrevios As New PointPairList
-                    Dim double_pendiente As Double = CDouble(Me.odtPuntos.Rows(i).Item(1))
-                    Dim double_ordenada As Double = CDouble(Me.odtPuntos.Rows(i).Item(2))
+                    Dim double_pendiente As Double = CDbl(Me.odtPuntos.Rows(i).Item(1))
+                    Dim double_ordenada As Double = CDbl(Me.odtPuntos.Rows(i).Item(2))
                     For j As Integer = 0 To Me.odtDatos.Rows.Count - 1
                         ' odtDatos columns as used here are: 0 = 0-based signal index, 1 = G2, 3 =
                         ' I/Io, 4 = ln(I/Io), 5 = colour index, 6 = symbol, 7 = point selected.
@@ -78,8 +78,8 @@ Partial Public Class ajusteGrafica
                     End With
                 ElseIf celdaTipo.Value = "Exponencial" Then
                     Dim pl_puntosPrevios As New PointPairList
-                    Dim double_pendiente As Double = CDouble(Me.odtPuntos.Rows(i).Item(1))
-                    Dim double_ordenada As Double = CDouble(Me.odtPuntos.Rows(i).Item(2))
+                    Dim double_pendiente As Double = CDbl(Me.odtPuntos.Rows(i).Item(1))
+                    Dim double_ordenada As Double = CDbl(Me.odtPuntos.Rows(i).Item(2))
                     For j As Integer = 0 To Me.odtDatos.Rows.Count - 1
                         If Me.odtDatos.Rows(j).Item(0) = i And Me.odtDatos.Rows(j).Item(7) = True Then
                             ' The exponential fit reuses the linear coefficients. The example
@@ -119,8 +119,8 @@ Partial Public Class ajusteGrafica
                 ElseIf celdaTipo.Value = "Ambos" Then
                     Dim pl_puntosPrevios As New PointPairList
                     Dim pl_exp As New PointPairList
-                    Dim double_pendiente As Double = CDouble(Me.odtPuntos.Rows(i).Item(1))
-                    Dim double_ordenada As Double = CDouble(Me.odtPuntos.Rows(i).Item(2))
+                    Dim double_pendiente As Double = CDbl(Me.odtPuntos.Rows(i).Item(1))
+                    Dim double_ordenada As Double = CDbl(Me.odtPuntos.Rows(i).Item(2))
                     For j As Integer = 0 To Me.odtDatos.Rows.Count - 1
                         ' Unlike the single-fit branches, this one does not test column 7, so
                         ' every point of the signal is drawn and fitted, selected or not.

@@ -314,7 +314,7 @@ Partial Public Class ajusteGrafica
     Private Sub AExcelToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AExcelToolStripMenuItem.Click
 
         ' Checks that Excel is registered before opening the report options.
-        Dim excelType = Type.GetTypeFromProgID("Excel.Application")
+        Dim excelType = ExcelApplicationType()
         If excelType Is Nothing Then
             MessageBox.Show("No se puede mostrar el informe. Por favor, instale Microsoft Excel.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub

@@ -41,7 +41,7 @@ Partial Public Class ajusteGrafica
             Dim bm As System.Drawing.Bitmap = Nothing
 
             If Not bImg Is Nothing Then
-                Using ms = New IO.MemoryStream(bImg, 0, bImg.Length)
+                Using ms = New System.IO.MemoryStream(bImg, 0, bImg.Length)
                     ' Convertimos el array de bytes en formato btmap de la imagen.
                     ms.Write(bImg, 0, bImg.Length)
                     bm = Image.FromStream(ms, True)

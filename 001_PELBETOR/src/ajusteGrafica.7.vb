@@ -50,7 +50,7 @@ Partial Public Class ajusteGrafica
         ' (50,120,0,0,0,0,350) gives (470, 50), and the date gives (450, 70).
         gfx.DrawString("Informe", fuente, XBrushes.Black, calculoPosicion(50, 120, 0, 0, 0, 0, 350), XStringFormats.Center)
         gfx.DrawString(Now.ToShortDateString.ToString, fuente, XBrushes.Black, calculoPosicion(50, 100, 20, 0, 1, 0, 350), XStringFormats.Center)
-        gfx.DrawImage(My.Resources.LogotipoPelbeTorPequeño, calculoPosicion(40, 100, 0, 0, 0, 0, 0))
+        gfx.DrawImage(ToXImage(My.Resources.LogotipoPelbeTorPequeño), calculoPosicion(40, 100, 0, 0, 0, 0, 0))
 
         Dim fuente_datos As XFont = New XFont("Verdana", 14, XFontStyle.Bold)
         Dim fuente_datos_sencillo As XFont = New XFont("Verdana", 10, XFontStyle.Italic)

@@ -264,7 +264,7 @@ Partial Public Class ajusteGrafica
             btnCancelar.Dock = DockStyle.Fill
             btnCancelar.Margin = New Padding(0, 0, 0, 0)
             StudioTheme.StyleButton(btnCancelar, False)
-            Dim hint As Label = New Label() With {.Text = "Zoom: rueda · Mover: Alt + arrastrar", .Dock = DockStyle.Fill, .ForeColor = StudioTheme.Muted, .TextAlign = ContentAlignment.MiddleCenter, .Margin = New Padding(16, 0, 16, 0), .Font = New Font("Segoe UI", 10.5F), .AutoEllipsis = True, .Tag = "studio:hint"}
+            Dim hint As System.Windows.Forms.Label = New System.Windows.Forms.Label() With {.Text = "Zoom: rueda · Mover: Alt + arrastrar", .Dock = DockStyle.Fill, .ForeColor = StudioTheme.Muted, .TextAlign = ContentAlignment.MiddleCenter, .Margin = New Padding(16, 0, 16, 0), .Font = New Font("Segoe UI", 10.5F), .AutoEllipsis = True, .Tag = "studio:hint"}
             ' Starts with the toolbar command's enabled state. The EnabledChanged handler below
             ' keeps the two in step.
             fitStudioContinue = New Button() With {.Name = "ContinueToDiffusionButton", .Text = "Continuar a difusión  →", .Dock = DockStyle.Fill, .Margin = New Padding(0), .Enabled = tsb_parametros.Enabled}
@@ -322,14 +322,14 @@ Partial Public Class ajusteGrafica
 
     Private Function CreateFitDataCard(title As String, body As Control) As Panel
         ' The caption created by the full overload is discarded here.
-        Dim caption As Label = Nothing
+        Dim caption As System.Windows.Forms.Label = Nothing
         Return CreateFitDataCard(title, body, caption)
     End Function
 
-    Private Function CreateFitDataCard(title As String, body As Control, ByRef caption As Label) As Panel
+    Private Function CreateFitDataCard(title As String, body As Control, ByRef caption As System.Windows.Forms.Label) As Panel
         Dim card As Panel = StudioTheme.Card("", "", body)
         card.Padding = New Padding(8)
-        caption = New Label() With {.Text = title, .Dock = DockStyle.Top, .Height = 30, .Font = New Font("Segoe UI", 11.5F, FontStyle.Bold), .ForeColor = StudioTheme.Ink, .TextAlign = ContentAlignment.MiddleLeft, .Margin = New Padding(0), .AutoEllipsis = True, .Tag = "studio:card-title"}
+        caption = New System.Windows.Forms.Label() With {.Text = title, .Dock = DockStyle.Top, .Height = 30, .Font = New Font("Segoe UI", 11.5F, FontStyle.Bold), .ForeColor = StudioTheme.Ink, .TextAlign = ContentAlignment.MiddleLeft, .Margin = New Padding(0), .AutoEllipsis = True, .Tag = "studio:card-title"}
         card.Controls.Add(caption)
         Return card
     End Function

@@ -75,7 +75,7 @@ Partial Public Class parámetrosDifusion
                 Dim tamaño_titulo As New XFont("Verdana", 16, XFontStyle.Bold)
                 gfx.DrawString("Informe", tamaño_titulo, XBrushes.Black, calculoPosicion(50, 120, 0, 0, 0, 0, 370), XStringFormats.Center)
                 gfx.DrawString(Now.ToShortDateString.ToString, tamaño_titulo, XBrushes.Black, calculoPosicion(50, 100, 20, 0, 1, 0, 370), XStringFormats.Center)
-                gfx.DrawImage(My.Resources.LogotipoPelbeTorPequeño, calculoPosicion(40, 80, 0, 0, 0, 0, 0))
+                gfx.DrawImage(ToXImage(My.Resources.LogotipoPelbeTorPequeño), calculoPosicion(40, 80, 0, 0, 0, 0, 0))
                 Dim Tamaño_texto As New XFont("Verdana", 14, XFontStyle.Bold)
                 Dim tamaño_texto_nombre As New XFont("Verdana", 12, XFontStyle.Regular)
                 Dim Tamaño_subtitulo As New XFont("Verdana", 11, XFontStyle.Bold)
@@ -154,7 +154,7 @@ Partial Public Class parámetrosDifusion
                 End If
                 If GRegresion = True Then
                     ypos = ypos + xpos
-                    Dim imagenRegresion As XImage = rtImgaen
+                    Dim imagenRegresion As XImage = ToXImage(rtImgaen)
                     Dim Ancho As Integer = 430
                     ' The chart is drawn 430 points wide and 430 * 140 / 250 = 240.8 points high,
                     ' a 250:140 ratio. The cursor then moves 15 * 17 = 255 points, leaving about

@@ -410,7 +410,7 @@ Partial Public Class parámetrosDifusion
         ' Both files are checked before InsertProject, so a missing spectrum aborts without
         ' creating a project row.
         If frf1Ref Is Nothing OrElse procs Is Nothing Then
-            Throw New IO.FileNotFoundException("No se encuentran el espectro y sus parámetros originales. El proyecto no se ha guardado parcialmente.")
+            Throw New System.IO.FileNotFoundException("No se encuentran el espectro y sus parámetros originales. El proyecto no se ha guardado parcialmente.")
         End If
         Me.idproyecto = saveScope.InsertProject(Me.nombre_proyecto, Me.direccion, Me.nombre_real, Now, frf1Ref, procs)
 

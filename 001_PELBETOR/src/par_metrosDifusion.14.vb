@@ -85,7 +85,7 @@ Partial Public Class parámetrosDifusion
 
         Dim message = "El ajuste ha cambiado. Este es un análisis nuevo: revisa las condiciones y vuelve a calcular."
         If startNewProject Then message &= " Al guardarlo se creará un proyecto nuevo."
-        scientificNavigationNotice = New Label() With {
+        scientificNavigationNotice = New System.Windows.Forms.Label() With {
             .Name = "ScientificNavigationNotice",
             .Text = message,
             .Dock = DockStyle.Fill,
@@ -182,8 +182,8 @@ Partial Public Class parámetrosDifusion
         Return g
     End Function
 
-    Private Function ScientificLabel(caption As String, Optional muted As Boolean = False) As Label
-        Return New Label() With {
+    Private Function ScientificLabel(caption As String, Optional muted As Boolean = False) As System.Windows.Forms.Label
+        Return New System.Windows.Forms.Label() With {
             .Text = caption.Replace("\n", Environment.NewLine),
             .AutoSize = False,
             .Dock = DockStyle.Fill,

@@ -1,5 +1,5 @@
 Partial Class parámetrosDifusion
-    Inherits PelbeTor.ThemeStudio.Theming.StudioForm
+    Inherits StudioForm
 
     Friend WithEvents zgcElipsoideChen As PelbeTor.ModernPlotControl
     Friend WithEvents Label34 As System.Windows.Forms.Label

@@ -283,6 +283,6 @@ Partial Public Class parámetrosDifusion
     ''' </summary>
     Private scientificNavigationTimer1 As Boolean
     Private scientificNavigationTimer2 As Boolean
-    Private scientificNavigationNotice As Label
+    Private scientificNavigationNotice As System.Windows.Forms.Label
 
 End Class

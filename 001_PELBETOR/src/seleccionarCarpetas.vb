@@ -68,13 +68,13 @@ Public Class seleccionarCarpetas
          AddHandler cbxHasta.SelectedIndexChanged, AddressOf cbxHasta_SelectedIndexChanged
          Return True
       Catch ex As IO.DirectoryNotFoundException
-         System.Windows.MessageBox.Show(ex.Message, "Directory not found", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error)
+         MessageBox.Show(ex.Message, "Directory not found", MessageBoxButtons.OK, MessageBoxIcon.Error)
          Return False
       Catch ex As IO.FileNotFoundException
-         System.Windows.MessageBox.Show(ex.Message, "File not found", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error)
+         MessageBox.Show(ex.Message, "File not found", MessageBoxButtons.OK, MessageBoxIcon.Error)
          Return False
       Catch ex As IO.IOException
-         System.Windows.MessageBox.Show(ex.Message, "IO exception", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error)
+         MessageBox.Show(ex.Message, "IO exception", MessageBoxButtons.OK, MessageBoxIcon.Error)
          Return False
       Catch ex As Exception
          Return False
@@ -120,11 +120,11 @@ Public Class seleccionarCarpetas
       Else
          ' A message is shown only for Idioma 1, 2 or 3. The combos are cleared in every case.
          If My.Settings.Idioma = 1 Then
-            System.Windows.MessageBox.Show("Die erste Zahl darft größer als die letzte Zahl, versuchen Sie es noch ein mal", "Information", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Information)
+            MessageBox.Show("El número inicial tiene que ser mayor que el final, pruebe de nuevo", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
          ElseIf My.Settings.Idioma = 2 Then
-            System.Windows.MessageBox.Show("Initial number must be higher than final number, try again", "Information", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Information)
+            MessageBox.Show("Initial number must be higher than final number, try again", "Information", MessageBoxButtons.OK, MessageBoxIcon.Information)
          ElseIf My.Settings.Idioma = 3 Then
-            System.Windows.MessageBox.Show("El número inicial tiene que ser mayor que el final, pruebe de nuevo", "Información", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Information)
+            MessageBox.Show("Die erste Zahl darft größer als die letzte Zahl, versuchen Sie es noch ein mal", "Information", MessageBoxButtons.OK, MessageBoxIcon.Information)
          End If
          cbxDe.Text = ""
          cbxHasta.Text = ""
@@ -160,7 +160,7 @@ Public Class seleccionarCarpetas
          cbxHasta.Enabled = False
          Button1.Enabled = True
       Else
-         System.Windows.MessageBox.Show("El número inicial tiene que ser mayor que el final, pruebe de nuevo", "Información", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Information)
+         MessageBox.Show("El número inicial tiene que ser mayor que el final, pruebe de nuevo", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
          cbxDe.Text = ""
          cbxHasta.Text = ""
       End If

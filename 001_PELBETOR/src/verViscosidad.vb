@@ -28,11 +28,11 @@ Public Class verViscosidad
                 ComboBox1.Text = "Gleichung " & row.Item(8)
             End If
 
-            If row.Item(7) = 0 Then
+            If row.Item(8) = 0 Then
                 pcbE1.Visible = True
                 pcbE2.Visible = False
                 pcbE3.Visible = False
-            ElseIf row.Item(7) = 1 Then
+            ElseIf row.Item(8) = 1 Then
                 pcbE2.Visible = True
                 pcbE1.Visible = False
                 pcbE3.Visible = False

@@ -23,6 +23,38 @@ public sealed class FrameworkCatalogWire
     public double Kappa { get; set; }
     public DiffusionCompound[] Molecules { get; set; } = Array.Empty<DiffusionCompound>();
     public DiffusionSolvent[] Solvents { get; set; } = Array.Empty<DiffusionSolvent>();
+
+    /// <summary>Missing lists become empty, which Load then refuses.</summary>
+    public SmallMoleculeDiffusionCatalog ToCatalog() => new()
+    {
+        SchemaVersion = SchemaVersion,
+        Kappa = Kappa,
+        Molecules = Molecules ?? [],
+        Solvents = Solvents ?? []
+    };
+}
+
+/// <summary>How to start predict.py: the interpreter runs the script from the model folder.
+/// Nothing is held, so Dispose has nothing to release.</summary>
+public sealed class GeometryRuntimeLaunch : IDisposable
+{
+    public string Executable { get; }
+    public string[] Arguments { get; }
+    public string WorkingDirectory { get; }
+
+    private GeometryRuntimeLaunch(string executable, string[] arguments, string folder)
+    {
+        Executable = executable; Arguments = arguments; WorkingDirectory = folder;
+    }
+
+    public static GeometryRuntimeLaunch Create(string interpreter, string modelFolder)
+    {
+        var folder = Path.GetFullPath(modelFolder);
+        // -B keeps the model folder free of bytecode caches.
+        return new GeometryRuntimeLaunch(interpreter, ["-B", Path.Combine(folder, "predict.py")], folder);
+    }
+
+    public void Dispose() { }
 }
 
 public sealed class FrameworkGeometry
@@ -84,7 +116,7 @@ public sealed class FrameworkGeometry
         // missing field.
         if (String.IsNullOrWhiteSpace(wire.smiles) || String.IsNullOrWhiteSpace(wire.source)
             || !Finite(wire.hullVolumeA3) || !Finite(wire.perrinFactor)
-            || wire.perrinFactor is not > 1.000001 || wire.donorCount is not >= 0
+            || wire.perrinFactor > 1.000001 || wire.donorCount is not >= 0
             || wire.conformerCount is not > 0)
             throw new InvalidDataException("Incomplete 3D descriptors.");
         // The lookup repeats with the engine's returned SMILES, since that form can match an entry

@@ -1,0 +1,10 @@
+#!/usr/bin/env bash
+# Builds the program, the C# library, the stand-ins and the tests, then runs every test under Mono.
+set -euo pipefail
+cd "$(dirname "$0")"
+dotnet build PelbeTor.slnx -c Debug
+export MONO_IOMAP=all
+packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
+mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
+    tests/PELBETOR.Tests/bin/Debug/net48/PELBETOR.Tests.dll \
+    tests/PelbeTor.Library.Tests/bin/Debug/net48/PelbeTor.Library.Tests.dll -parallel none -noshadow
