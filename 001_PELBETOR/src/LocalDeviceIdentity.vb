@@ -196,7 +196,8 @@ Public Module LocalDeviceIdentity
                                    TypeOf ex Is UnauthorizedAccessException OrElse
                                    TypeOf ex Is COMException OrElse
                                    TypeOf ex Is SecurityException OrElse
-                                   TypeOf ex Is InvalidOperationException
+                                   TypeOf ex Is InvalidOperationException OrElse
+                                   TypeOf ex Is NotImplementedException
         End Try
 
         Dim addresses As New List(Of String)()

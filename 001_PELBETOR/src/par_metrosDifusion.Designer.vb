@@ -3552,7 +3552,7 @@ Partial Class parámetrosDifusion
         '
         'ToolTipProximaVersion
         '
-        Me.ToolTipProximaVersion.BackColor = System.Drawing.Color.Transparent
+        Me.ToolTipProximaVersion.BackColor = System.Drawing.SystemColors.Info
         '
         'parámetrosDifusion
         '
