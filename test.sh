@@ -3,7 +3,7 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 dotnet build PelbeTor.slnx -c Debug
-export MONO_IOMAP=all
+export MONO_IOMAP=all LANG=es_ES.UTF-8
 packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
 mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
     tests/PELBETOR.Tests/bin/Debug/net48/PELBETOR.Tests.dll \
