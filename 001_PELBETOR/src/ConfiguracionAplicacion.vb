@@ -107,16 +107,7 @@ Public Class ConfiguracionAplicacion
             dgvIdiomas.DataSource = odt_idoma
             ''Desactivamos la columna con el id_idioma
             dgvIdiomas.Columns(0).Visible = False
-            'Quitar la selección de celdas que hace el dgvIdiomas
-            dgvIdiomas.ClearSelection()
-            ' Only the row whose id matches the stored language is selected, after ClearSelection
-            ' removed the grid's default selection.
-            For Each row As DataGridViewRow In dgvIdiomas.Rows
-                If Not row.IsNewRow AndAlso Convert.ToInt32(row.Cells(0).Value) = Idioma_seleccionado Then
-                    row.Selected = True
-                    dgvIdiomas.CurrentCell = row.Cells(1)
-                End If
-            Next
+            SelectLanguageRow()
 
             ' Paths are bound before the caption pass because it renames dgvPath columns 2 and 3,
             ' which must exist by then.
@@ -141,6 +132,35 @@ Public Class ConfiguracionAplicacion
             LegacyEnvironment.ReportError(ex)
         End Try
     End Sub
+    Private Sub SelectLanguageRow()
+        'Quitar la selección de celdas que hace el dgvIdiomas
+        dgvIdiomas.ClearSelection()
+        ' Only the row whose id matches the stored language is selected, after ClearSelection
+        ' removed the grid's default selection.
+        For Each row As DataGridViewRow In dgvIdiomas.Rows
+            If Not row.IsNewRow AndAlso Convert.ToInt32(row.Cells(0).Value) = Idioma_seleccionado Then
+                row.Selected = True
+                dgvIdiomas.CurrentCell = row.Cells(1)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Mono binds a grid again when its handle is created, on the first display of its page, and
+    ''' so rebuilds the columns set up by Load and the layout: the id columns are hidden, the
+    ''' headers given and the chosen language selected once more.
+    ''' </summary>
+    Private Sub Grids_DataBindingComplete(sender As Object, e As DataGridViewBindingCompleteEventArgs) Handles dgvPath.DataBindingComplete, dgvIdiomas.DataBindingComplete
+        If Not layoutConfigured Then Return
+        dgvPath.Columns(0).Visible = False
+        dgvPath.Columns(1).Visible = False
+        dgvIdiomas.Columns(0).Visible = False
+        renombreObjetosIdioma(Idioma_seleccionado)
+        SettingsPresentation.ConfigurePathColumns(Me)
+        SettingsPresentation.ConfigureLanguageColumns(Me)
+        SelectLanguageRow()
+    End Sub
+
     ''' <summary>
     ''' The presentation is applied once per form, and later calls return at once.
     ''' </summary>

@@ -515,11 +515,11 @@ Partial Public Class parámetrosDifusion
             ' Only languages 1, 2 and 3 show a message. For any other value the form still closes,
             ' without a message.
             If My.Settings.Idioma = 1 Then
-                MessageBox.Show("Unerwartet Fehler: " & ex.ToString, "Fehler", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show("Ha ocurrido un error: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             ElseIf My.Settings.Idioma = 2 Then
                 MessageBox.Show("Unexpected error: " & ex.Message & " You need to introduce data like Standards, Viscosity fluids and much more. The calculation will be stopped. Add this data using the buttons located  in the toolbar in main window.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             ElseIf My.Settings.Idioma = 3 Then
-                MessageBox.Show("Ha ocurrido un error: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("Unerwartet Fehler: " & ex.ToString, "Fehler", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
 
             ' Closing from Load ends the form even though setup is incomplete.

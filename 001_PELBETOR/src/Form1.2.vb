@@ -406,7 +406,7 @@ Partial Public Class Form1
                 st = folderDir(fbd_ne.SelectedPath)
 
                 directorio_dp = st(0)
-                Dim path_trimmeds() As String = fbd_ne.SelectedPath.Split("\")
+                Dim path_trimmeds() As String = fbd_ne.SelectedPath.Split("\"c, "/"c)
                 Me.experimento(numeroExperimento) = New experimento(Trim(path_trimmeds(path_trimmeds.Count - 1)), fbd_ne.SelectedPath)
 
                 ' A load counts only if the first numbered subfolder contains acqus.
@@ -452,7 +452,7 @@ Partial Public Class Form1
 
                 For Each folder In carpetas
 
-                    Dim st() As String = folder.Split("\")
+                    Dim st() As String = folder.Split("\"c, "/"c)
                     Dim st_Exp() As String = New String() {}
 
                     Try
@@ -460,7 +460,7 @@ Partial Public Class Form1
 
                         directorio_dp = st_Exp(0)
 
-                        Dim path_trimmeds() As String = folder.Split("\")
+                        Dim path_trimmeds() As String = folder.Split("\"c, "/"c)
                         Me.experimento(numeroExperimento) = New experimento(Trim(path_trimmeds(path_trimmeds.Count - 1)), folder)
                     Catch ex As Exception
 
@@ -510,14 +510,14 @@ Partial Public Class Form1
 
             Dim DirInt(Directories.Count - 1) As Integer
             Dim DirNumber As String = String.Empty
-            Dim st() As String = Directories(0).Split("\")
+            Dim st() As String = Directories(0).Split("\"c, "/"c)
 
             For i = 0 To st.Count - 2
-                DirNumber = Trim(DirNumber & st(i) & "\")
+                DirNumber = Trim(DirNumber & st(i) & Path.DirectorySeparatorChar)
 
             Next
             For i = 0 To Directories.Count - 1
-                st = Directories(i).Split("\")
+                st = Directories(i).Split("\"c, "/"c)
                 DirInt(i) = CType(st(st.Count - 1), Integer)
             Next
             Array.Sort(DirInt)
@@ -542,14 +542,14 @@ Partial Public Class Form1
     ''' is registered into that slot before the counter advances.
     ''' </summary>
     Private Sub LoadTree(ByVal d_principal As String, ByVal d_resto() As String)
-        Dim st() As String = d_principal.Split("\")
+        Dim st() As String = d_principal.Split("\"c, "/"c)
         Dim Tn As TreeNode
         Tn = Me.TreeView1.Nodes.Add(Trim(st(st.Count - 1)))
 
         ReDim keyItemexperimento(d_resto.Count - 1)
         For i = 0 To d_resto.Count - 1
 
-            st = d_resto(i).Split("\")
+            st = d_resto(i).Split("\"c, "/"c)
 
             Tn.Nodes.Add(Trim(st(st.Count - 1)))
 
@@ -574,7 +574,7 @@ Partial Public Class Form1
 
                 directorio_dp = st(0)
 
-                Dim path_trimmeds() As String = fbd.SelectedPath.Split("\")
+                Dim path_trimmeds() As String = fbd.SelectedPath.Split("\"c, "/"c)
                 Me.experimento(numeroExperimento) = New experimento(Trim(path_trimmeds(path_trimmeds.Count - 1)), fbd.SelectedPath)
 
                 If st.Count <> 0 AndAlso File.Exists(st(0) & "\acqus") = True Then

@@ -80,12 +80,15 @@ Partial Public Class Form1
             .Padding = New Padding(8, 4, 8, 4)}
         ' The drop-down reuses the strip's renderer so the moved buttons are drawn the same way
         ' they were on the strip.
+        ' Flow top-down lays the items out as a vertical stack; Mono's vertical stack layout
+        ' fails on a plain drop-down.
         catalogueMenu.DropDown = New ToolStripDropDown() With {
-            .LayoutStyle = ToolStripLayoutStyle.VerticalStackWithOverflow,
+            .LayoutStyle = ToolStripLayoutStyle.Flow,
             .AutoSize = True,
             .Padding = New Padding(6),
             .BackColor = System.Drawing.Color.White,
             .Renderer = ToolStrip1.Renderer}
+        DirectCast(catalogueMenu.DropDown.LayoutSettings, FlowLayoutSettings).FlowDirection = FlowDirection.TopDown
 
         ' Las acciones de referencia abandonan la cinta principal y pasan al
         ' menú de catálogos.

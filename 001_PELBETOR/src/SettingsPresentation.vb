@@ -244,17 +244,7 @@ Module SettingsPresentation
         page.Controls.Add(DeviceDetails(window, language), 0, 0)
         page.Controls.Add(window.Label2, 0, 1)
         StyleGrid(window.dgvPath)
-        ' Headers and widths change only when at least four columns exist; otherwise the grid
-        ' keeps its columns as they are.
-        If window.dgvPath.Columns.Count >= 4 Then
-            window.dgvPath.Columns(2).HeaderText = "Carpeta de trabajo"
-            window.dgvPath.Columns(2).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
-            window.dgvPath.Columns(2).MinimumWidth = 300
-            window.dgvPath.Columns(3).HeaderText = "Fecha"
-            window.dgvPath.Columns(3).AutoSizeMode = DataGridViewAutoSizeColumnMode.None
-            window.dgvPath.Columns(3).MinimumWidth = 212
-            window.dgvPath.Columns(3).Width = 212
-        End If
+        ConfigurePathColumns(window)
         page.Controls.Add(StudioTheme.Card("", "", window.dgvPath), 0, 2)
         Dim action = Layout("SettingsPathActions", 2, 1)
         action.ColumnStyles.Clear()
@@ -387,6 +377,33 @@ Module SettingsPresentation
         End Select
     End Function
 
+    ''' <summary>
+    ''' Also called again by the window when a grid has been bound anew and its columns rebuilt.
+    ''' </summary>
+    Friend Sub ConfigurePathColumns(window As ConfiguracionAplicacion)
+        ' Headers and widths change only when at least four columns exist; otherwise the grid
+        ' keeps its columns as they are.
+        If window.dgvPath.Columns.Count >= 4 Then
+            window.dgvPath.Columns(2).HeaderText = "Carpeta de trabajo"
+            window.dgvPath.Columns(2).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+            window.dgvPath.Columns(2).MinimumWidth = 300
+            window.dgvPath.Columns(3).HeaderText = "Fecha"
+            window.dgvPath.Columns(3).AutoSizeMode = DataGridViewAutoSizeColumnMode.None
+            window.dgvPath.Columns(3).MinimumWidth = 212
+            window.dgvPath.Columns(3).Width = 212
+        End If
+    End Sub
+
+    Friend Sub ConfigureLanguageColumns(window As ConfiguracionAplicacion)
+        ' Hidden columns are left untouched; only visible ones share the width.
+        For Each column As DataGridViewColumn In window.dgvIdiomas.Columns
+            If column.Visible Then
+                column.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+                column.MinimumWidth = 160
+            End If
+        Next
+    End Sub
+
     Private Sub ConfigureLanguages(window As ConfiguracionAplicacion)
         Dim page = Layout("SettingsLanguages", 1, 3)
         page.Padding = New Padding(4, 12, 4, 0)
@@ -395,13 +412,7 @@ Module SettingsPresentation
         page.RowStyles.Add(New RowStyle(SizeType.Absolute, 52))
         page.Controls.Add(Note("Selecciona el idioma de la aplicación. Guarda los cambios para conservar tu elección."), 0, 0)
         StyleGrid(window.dgvIdiomas)
-        ' Hidden columns are left untouched; only visible ones share the width.
-        For Each column As DataGridViewColumn In window.dgvIdiomas.Columns
-            If column.Visible Then
-                column.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
-                column.MinimumWidth = 160
-            End If
-        Next
+        ConfigureLanguageColumns(window)
         page.Controls.Add(StudioTheme.Card("Idiomas disponibles", "", window.dgvIdiomas), 0, 1)
         Dim action = Layout("SettingsLanguageActions", 2, 1)
         action.ColumnStyles.Clear()

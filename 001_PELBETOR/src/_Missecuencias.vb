@@ -44,6 +44,10 @@ Public Class _Missecuencias
             dgvMisecuencia.Columns(3).HeaderText = "Δ"
             dgvMisecuencia.Columns(4).HeaderText = "δ"
             dgvMisecuencia.Columns(5).HeaderText = "Fecha"
+            ' This runs again after each add; a second binding of the same Text property throws,
+            ' so the old bindings are removed first.
+            txtNombre.DataBindings.Clear()
+            txtFecha.DataBindings.Clear()
             Dim bind_name = New Binding("Text", BindingSource1, "Nombredelasecuencia", True)
             txtNombre.DataBindings.Add(bind_name)
             Dim bind_date = New Binding("Text", BindingSource1, "Fecha", True)

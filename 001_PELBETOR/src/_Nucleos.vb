@@ -39,6 +39,10 @@ Public Class _Nucleos
             BindingSource1.DataSource = odt
             dgvNucleos.DataSource = BindingSource1
 
+            ' This runs again after each add; a second binding of the same Text property throws,
+            ' so the old bindings are removed first.
+            txtNombre.DataBindings.Clear()
+            txtCGiro.DataBindings.Clear()
             Dim bind1 As New Binding("Text", BindingSource1, "Nombre", True)
             txtNombre.DataBindings.Add(bind1)
             Dim bind2 As New Binding("Text", BindingSource1, "Ctegiromagnetica", True)

@@ -48,6 +48,10 @@ Public Class _Patrones
 
             ' Nombre and Dpatron must be columns of Patrones, so both boxes follow the grid's
             ' current row.
+            ' This runs again after each add; a second binding of the same Text property throws,
+            ' so the old bindings are removed first.
+            txtPatron.DataBindings.Clear()
+            txtDifusion.DataBindings.Clear()
             Dim Newbind As Binding = New Binding("Text", BindingSource1, "Nombre", True)
             txtPatron.DataBindings.Add(Newbind)
             Dim Newbind1 As Binding = New Binding("Text", BindingSource1, "Dpatron", True)

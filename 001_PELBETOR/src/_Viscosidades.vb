@@ -40,6 +40,10 @@ Public Class _Viscosidades
             dgvViscosidades.DataSource = BindingSource1
 
             'enlace los datos
+            ' This runs again after each add; a second binding of the same Text property throws,
+            ' so the old bindings are removed first.
+            txtNombre.DataBindings.Clear()
+            txtTEcuacion.DataBindings.Clear()
             Dim obind = New Binding("Text", BindingSource1, "Nombre", True)
             ' The grid is read-only, so edits reach odt only through these bound text boxes.
             txtNombre.DataBindings.Add(obind)

@@ -1,4 +1,4 @@
-Imports System.Threading
+﻿Imports System.Threading
 
 ''' <summary>
 ''' MDI container whose child screens are hosted inside Panel2 of the split container, one per
@@ -179,7 +179,7 @@ Public Class _gestionDatos
             ' The search compares every control in Panel2, not only forms opened from this tree. A
             ' screen from another tree with the same caption would be brought forward instead.
             For Each c As Control In SplitContainer1.Panel2.Controls
-                If c.Text = nodoSeleccionado.Text Then
+                If Equals(c.Tag, nodoSeleccionado.Text) Then
                     volver = True
                     c.BringToFront() 'Tratalo así cuando encontraste la coincidencia
                     Exit For 'no hay necesidad que siga buscando
@@ -198,15 +198,11 @@ Public Class _gestionDatos
                 Try
                     Try
                         Dim _gestionProyectos As New gestionProyectos
-                        ' MdiParent has to be set before Controls.Add: it makes the form
-                        ' non-top-level, and WinForms refuses to add a top-level form as a child
-                        ' control.
-                        _gestionProyectos.MdiParent = Me
-                        ' Open screens are found again by their Text, so it must equal the node
-                        ' text for a second click to bring this one forward instead of opening
+                        ' AgregarAlPanel keeps this node text in Tag, where open screens are found
+                        ' again, so a second click brings this one forward instead of opening
                         ' another.
                         _gestionProyectos.Text = nodoSeleccionado.Text
-                        Me.SplitContainer1.Panel2.Controls.Add(_gestionProyectos)
+                        AgregarAlPanel(_gestionProyectos)
                         _gestionProyectos.renombreObjetosIdioma(My.Settings.Idioma)
                         _gestionProyectos.Show()
                         ' Runs after Show, once the child is hosted in Panel2, and receives the
@@ -231,7 +227,7 @@ Public Class _gestionDatos
             ' Same lookup as for experiments: a screen already open under this caption is brought
             ' forward and nothing new is created.
             For Each c As Control In SplitContainer1.Panel2.Controls
-                If c.Text = nodoSeleccionado.Text Then
+                If Equals(c.Tag, nodoSeleccionado.Text) Then
                     volver = True
                     c.BringToFront() 'Tratalo así cuando encontraste la coincidencia
                     Exit For 'no hay necesidad que siga buscando
@@ -255,9 +251,8 @@ Public Class _gestionDatos
                                 nodoSeleccionado.ImageIndex = 0
                                 nodoSeleccionado.SelectedImageIndex = 0
                                 Dim _Proyectos As New _Proyectos
-                                _Proyectos.MdiParent = Me
                                 _Proyectos.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Proyectos)
+                                AgregarAlPanel(_Proyectos)
                                 _Proyectos.renombreObjetosIdioma(My.Settings.Idioma)
                                 ' Only the experiments, sequences and paths screens receive the
                                 ' user id; standards, viscosities and nuclei are opened without
@@ -268,36 +263,32 @@ Public Class _gestionDatos
                                 nodoSeleccionado.ImageIndex = 3
                                 nodoSeleccionado.SelectedImageIndex = 3
                                 Dim _Patrones As New _Patrones
-                                _Patrones.MdiParent = Me
                                 _Patrones.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Patrones)
+                                AgregarAlPanel(_Patrones)
                                 _Patrones.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Patrones.Show()
                             ElseIf nodoSeleccionado.Text = "Viscosidades" Then
                                 nodoSeleccionado.ImageIndex = 2
                                 nodoSeleccionado.SelectedImageIndex = 2
                                 Dim _Viscosidades As New _Viscosidades
-                                _Viscosidades.MdiParent = Me
                                 _Viscosidades.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Viscosidades)
+                                AgregarAlPanel(_Viscosidades)
                                 _Viscosidades.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Viscosidades.Show()
                             ElseIf nodoSeleccionado.Text = "Núcleos" Then
                                 nodoSeleccionado.ImageIndex = 4
                                 nodoSeleccionado.SelectedImageIndex = 4
                                 Dim _Nucleos As New _Nucleos
-                                _Nucleos.MdiParent = Me
                                 _Nucleos.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Nucleos)
+                                AgregarAlPanel(_Nucleos)
                                 _Nucleos.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Nucleos.Show()
                             ElseIf nodoSeleccionado.Text = "Mis secuencias" Then
                                 nodoSeleccionado.ImageIndex = 1
                                 nodoSeleccionado.SelectedImageIndex = 1
                                 Dim _Missecuencias As New _Missecuencias
-                                _Missecuencias.MdiParent = Me
                                 _Missecuencias.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Missecuencias)
+                                AgregarAlPanel(_Missecuencias)
                                 _Missecuencias.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Missecuencias.usuario(identidad_usuario)
                                 _Missecuencias.Show()
@@ -305,9 +296,8 @@ Public Class _gestionDatos
                                 nodoSeleccionado.ImageIndex = 5
                                 nodoSeleccionado.SelectedImageIndex = 5
                                 Dim _Mispaths As New _Mispaths
-                                _Mispaths.MdiParent = Me
                                 _Mispaths.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Mispaths)
+                                AgregarAlPanel(_Mispaths)
                                 _Mispaths.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Mispaths.usuario(identidad_usuario)
                                 _Mispaths.Show()
@@ -317,9 +307,8 @@ Public Class _gestionDatos
                                 nodoSeleccionado.ImageIndex = 0
                                 nodoSeleccionado.SelectedImageIndex = 0
                                 Dim _Proyectos As New _Proyectos
-                                _Proyectos.MdiParent = Me
                                 _Proyectos.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Proyectos)
+                                AgregarAlPanel(_Proyectos)
                                 _Proyectos.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Proyectos.usuario(identidad_usuario)
                                 _Proyectos.Show()
@@ -327,36 +316,32 @@ Public Class _gestionDatos
                                 nodoSeleccionado.ImageIndex = 3
                                 nodoSeleccionado.SelectedImageIndex = 3
                                 Dim _Patrones As New _Patrones
-                                _Patrones.MdiParent = Me
                                 _Patrones.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Patrones)
+                                AgregarAlPanel(_Patrones)
                                 _Patrones.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Patrones.Show()
                             ElseIf nodoSeleccionado.Text = "Viscosities" Then
                                 nodoSeleccionado.ImageIndex = 2
                                 nodoSeleccionado.SelectedImageIndex = 2
                                 Dim _Viscosidades As New _Viscosidades
-                                _Viscosidades.MdiParent = Me
                                 _Viscosidades.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Viscosidades)
+                                AgregarAlPanel(_Viscosidades)
                                 _Viscosidades.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Viscosidades.Show()
                             ElseIf nodoSeleccionado.Text = "Nucleus" Then
                                 nodoSeleccionado.ImageIndex = 4
                                 nodoSeleccionado.SelectedImageIndex = 4
                                 Dim _Nucleos As New _Nucleos
-                                _Nucleos.MdiParent = Me
                                 _Nucleos.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Nucleos)
+                                AgregarAlPanel(_Nucleos)
                                 _Nucleos.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Nucleos.Show()
                             ElseIf nodoSeleccionado.Text = "Own sequences" Then
                                 nodoSeleccionado.ImageIndex = 1
                                 nodoSeleccionado.SelectedImageIndex = 1
                                 Dim _Missecuencias As New _Missecuencias
-                                _Missecuencias.MdiParent = Me
                                 _Missecuencias.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Missecuencias)
+                                AgregarAlPanel(_Missecuencias)
                                 _Missecuencias.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Missecuencias.usuario(identidad_usuario)
                                 _Missecuencias.Show()
@@ -364,9 +349,8 @@ Public Class _gestionDatos
                                 nodoSeleccionado.ImageIndex = 5
                                 nodoSeleccionado.SelectedImageIndex = 5
                                 Dim _Mispaths As New _Mispaths
-                                _Mispaths.MdiParent = Me
                                 _Mispaths.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Mispaths)
+                                AgregarAlPanel(_Mispaths)
                                 _Mispaths.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Mispaths.usuario(identidad_usuario)
                                 _Mispaths.Show()
@@ -376,9 +360,8 @@ Public Class _gestionDatos
                                 nodoSeleccionado.ImageIndex = 0
                                 nodoSeleccionado.SelectedImageIndex = 0
                                 Dim _Proyectos As New _Proyectos
-                                _Proyectos.MdiParent = Me
                                 _Proyectos.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Proyectos)
+                                AgregarAlPanel(_Proyectos)
                                 _Proyectos.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Proyectos.usuario(identidad_usuario)
                                 _Proyectos.Show()
@@ -386,36 +369,32 @@ Public Class _gestionDatos
                                 nodoSeleccionado.ImageIndex = 3
                                 nodoSeleccionado.SelectedImageIndex = 3
                                 Dim _Patrones As New _Patrones
-                                _Patrones.MdiParent = Me
                                 _Patrones.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Patrones)
+                                AgregarAlPanel(_Patrones)
                                 _Patrones.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Patrones.Show()
                             ElseIf nodoSeleccionado.Text = "Viskositäten" Then
                                 nodoSeleccionado.ImageIndex = 2
                                 nodoSeleccionado.SelectedImageIndex = 2
                                 Dim _Viscosidades As New _Viscosidades
-                                _Viscosidades.MdiParent = Me
                                 _Viscosidades.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Viscosidades)
+                                AgregarAlPanel(_Viscosidades)
                                 _Viscosidades.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Viscosidades.Show()
                             ElseIf nodoSeleccionado.Text = "Kerne" Then
                                 nodoSeleccionado.ImageIndex = 4
                                 nodoSeleccionado.SelectedImageIndex = 4
                                 Dim _Nucleos As New _Nucleos
-                                _Nucleos.MdiParent = Me
                                 _Nucleos.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Nucleos)
+                                AgregarAlPanel(_Nucleos)
                                 _Nucleos.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Nucleos.Show()
                             ElseIf nodoSeleccionado.Text = "Meine sequenzen" Then
                                 nodoSeleccionado.ImageIndex = 1
                                 nodoSeleccionado.SelectedImageIndex = 1
                                 Dim _Missecuencias As New _Missecuencias
-                                _Missecuencias.MdiParent = Me
                                 _Missecuencias.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Missecuencias)
+                                AgregarAlPanel(_Missecuencias)
                                 _Missecuencias.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Missecuencias.usuario(identidad_usuario)
                                 _Missecuencias.Show()
@@ -423,9 +402,8 @@ Public Class _gestionDatos
                                 nodoSeleccionado.ImageIndex = 5
                                 nodoSeleccionado.SelectedImageIndex = 5
                                 Dim _Mispaths As New _Mispaths
-                                _Mispaths.MdiParent = Me
                                 _Mispaths.Text = nodoSeleccionado.Text
-                                Me.SplitContainer1.Panel2.Controls.Add(_Mispaths)
+                                AgregarAlPanel(_Mispaths)
                                 _Mispaths.renombreObjetosIdioma(My.Settings.Idioma)
                                 _Mispaths.usuario(identidad_usuario)
                                 _Mispaths.Show()
@@ -441,6 +419,21 @@ Public Class _gestionDatos
         Catch ex As Exception
 
         End Try
+    End Sub
+    ''' <summary>
+    ''' Hosts a child screen in Panel2 and keeps its caption at that moment (the node text) in Tag,
+    ''' where the trees look for open screens; the screens may change their own caption later.
+    ''' MdiParent makes the form non-top-level, which Controls.Add needs; Mono refuses a form with
+    ''' an MDI parent in a panel, so there it is only made non-top-level.
+    ''' </summary>
+    Private Sub AgregarAlPanel(hijo As Form)
+        hijo.Tag = hijo.Text
+        If Type.GetType("Mono.Runtime") Is Nothing Then
+            hijo.MdiParent = Me
+        Else
+            hijo.TopLevel = False
+        End If
+        Me.SplitContainer1.Panel2.Controls.Add(hijo)
     End Sub
     Public Sub recargarPATHFORM1()
         ' Owner must be a Form1. If it is another form type, CType throws InvalidCastException; if
@@ -459,7 +452,7 @@ Public Class _gestionDatos
             For Each c As Control In SplitContainer1.Panel2.Controls
                 ' Function screens are matched by caption just like the other trees, so a function
                 ' with the same caption as a data screen would bring that screen forward.
-                If c.Text = nodoSeleccionado.Text Then
+                If Equals(c.Tag, nodoSeleccionado.Text) Then
                     volver = True
                     c.BringToFront() 'Tratalo así cuando encontraste la coincidencia
                     Exit For 'no hay necesidad que siga buscando
@@ -472,17 +465,15 @@ Public Class _gestionDatos
                     If My.Settings.Idioma = 1 Then
                         If nodoSeleccionado.Text = "Comparación" Then
                             Dim formComparacion As New _Comparación()
-                            formComparacion.MdiParent = Me
                             formComparacion.Text = nodoSeleccionado.Text
-                            Me.SplitContainer1.Panel2.Controls.Add(formComparacion)
+                            AgregarAlPanel(formComparacion)
                             formComparacion.Show()
                         End If
                     ElseIf My.Settings.Idioma = 2 Then
                         If nodoSeleccionado.Text = "Comparison" Then
                             Dim formComparacion As New _Comparación()
-                            formComparacion.MdiParent = Me
                             formComparacion.Text = nodoSeleccionado.Text
-                            Me.SplitContainer1.Panel2.Controls.Add(formComparacion)
+                            AgregarAlPanel(formComparacion)
                             formComparacion.Show()
                         ElseIf nodoSeleccionado.Text = "Microfriction theory" Then
                         ElseIf nodoSeleccionado.Text = "Wirtz" Then
@@ -495,9 +486,8 @@ Public Class _gestionDatos
                     ElseIf My.Settings.Idioma = 3 Then
                         If nodoSeleccionado.Text = "Vergleich" Then
                             Dim formComparacion As New _Comparación()
-                            formComparacion.MdiParent = Me
                             formComparacion.Text = nodoSeleccionado.Text
-                            Me.SplitContainer1.Panel2.Controls.Add(formComparacion)
+                            AgregarAlPanel(formComparacion)
                             formComparacion.Show()
                         End If
                     End If

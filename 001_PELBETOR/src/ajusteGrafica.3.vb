@@ -17,8 +17,8 @@ Partial Public Class ajusteGrafica
         RequireInitialFitSources()
         ' The grids are unbound before the tables are emptied and refilled, then rebound once at
         ' the end.
-        Me.dgvPuntos.DataSource = ""
-        Me.dgvDatos.DataSource = ""
+        Me.dgvPuntos.DataSource = Nothing
+        Me.dgvDatos.DataSource = Nothing
         'el siguiente codigo para el proceso vacio tablas de datos durante el proceso
         Me.odtDatos.Clear()
         Me.odtPuntos.Clear()

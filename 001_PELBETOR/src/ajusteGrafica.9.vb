@@ -24,11 +24,9 @@ Partial Public Class ajusteGrafica
                     ' a partial fit is never drawn.
                     If point.SignedWindowReview Is Nothing OrElse row >= carpetaexperimetos.Count Then Exit For
                     Dim experiment As String = carpetaexperimetos(row).Carpeta
-                    ' A row matches only when column 3 equals the folder name and columns 4 and 5
-                    ' hold boxed Integer values equal to the peak and point index.
-                    ' Integer.Equals(Object) returns False for a Long, Short or Double holding the
-                    ' same number, so the peak would then get no fit.
-                    Dim records As Data.DataRow() = odtDatos.Rows.Cast(Of Data.DataRow)().Where(Function(x) x(3).ToString() = experiment AndAlso CInt(index).Equals(x(4)) AndAlso row.Equals(x(5))).ToArray()
+                    ' A row matches when column 10 (Experimento) equals the folder name and column
+                    ' 0 (Identidad, an Int16) equals the peak index.
+                    Dim records As Data.DataRow() = odtDatos.Rows.Cast(Of Data.DataRow)().Where(Function(x) x(10).ToString() = experiment AndAlso Convert.ToInt32(x(0), CultureInfo.InvariantCulture) = index).ToArray()
                     If records.Length <> 1 Then Exit For
                     ' Column 1 supplies each point's x value, which the chart plots on the G²
                     ' axis. Column 7 is the manual include flag passed to the fit.

@@ -242,7 +242,8 @@ Public Class nuevoPatron
 
         nombreN = CType(drNucleo.Item(1), String)
 
-        cteN = CDbl(drNucleo.Item(2))
+        ' nuevoNucleo stores the constant with a decimal comma, so it is read as es-ES.
+        cteN = Convert.ToDouble(drNucleo.Item(2), Globalization.CultureInfo.CreateSpecificCulture("es-ES"))
 
 
 

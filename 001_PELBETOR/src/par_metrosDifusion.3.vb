@@ -283,7 +283,8 @@ Partial Public Class parámetrosDifusion
         DeltaMayusculaBruker = Valor_D_numerico(20) * 1000
         DeltaMinusculaBruker = Valor_P_numerico(30) / 1000 'P(30)/1000
 
-        D1muestra = Valor_D_numerico(0) * 1000
+        ' D1 is index 1 and stays in seconds, as in the per-signal rows (Difusi_n2.vb).
+        D1muestra = Valor_D_numerico(1)
 
     End Sub
 

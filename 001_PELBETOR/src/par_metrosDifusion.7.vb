@@ -498,4 +498,22 @@ Partial Public Class parámetrosDifusion
     Private Sub zgcEsferaWirtz_Load(sender As Object, e As EventArgs) Handles zgcEsferaWirtz.Load
 
     End Sub
+
+    ''' <summary>
+    ''' Text shown for the point under the cursor on the six size-and-shape plots: the curve (shape
+    ''' and formulation) and the point's solvent radius rd in Å and factor C, as the axes title them.
+    ''' </summary>
+    Private Function zgcFactorC_PointValueEvent(ByVal sender As ZedGraphControl, ByVal pane As GraphPane, ByVal curve As CurveItem, ByVal iPt As Integer) As String Handles zgcEsferaWirtz.PointValueEvent, zgcEsferaChen.PointValueEvent, zgcCilindroWirtz.PointValueEvent, zgcCilindroChen.PointValueEvent, zgcElipsoideWirtz.PointValueEvent, zgcElipsoideChen.PointValueEvent
+        Dim punto As PointPair = curve(iPt)
+        Dim forma As String
+        If sender Is zgcEsferaWirtz OrElse sender Is zgcEsferaChen Then
+            forma = If(My.Settings.Idioma = "2", "Sphere", If(My.Settings.Idioma = "3", "Kugel", "Esfera"))
+        ElseIf sender Is zgcCilindroWirtz OrElse sender Is zgcCilindroChen Then
+            forma = If(My.Settings.Idioma = "2", "Cylinder", If(My.Settings.Idioma = "3", "Zylinder", "Cilindro"))
+        Else
+            forma = If(My.Settings.Idioma = "2" OrElse My.Settings.Idioma = "3", "Ellipsoid", "Elipsoide")
+        End If
+        Dim modelo As String = If(sender Is zgcEsferaWirtz OrElse sender Is zgcCilindroWirtz OrElse sender Is zgcElipsoideWirtz, "Wirtz", "Chen")
+        Return String.Format(CultureInfo.CurrentCulture, "{0} · {1} · rd {2:F4} Å · C {3:G6}", forma, modelo, punto.X, punto.Y)
+    End Function
 End Class

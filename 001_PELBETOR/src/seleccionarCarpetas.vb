@@ -49,7 +49,7 @@ Public Class seleccionarCarpetas
             ' The last path segment must be a plain number. For example, "...\12" gives the list
             ' item "Experimento 12" and the value 12. A non-numeric name makes CInt throw, and the
             ' method returns False.
-            carpeta_proc = proc_experimento.Item(keyItemexperimento(i)).ToString.Split("\")
+            carpeta_proc = proc_experimento.Item(keyItemexperimento(i)).ToString.Split("\"c, "/"c)
             chklbCarpetas.Items.Add("Experimento " & carpeta_proc(carpeta_proc.Length - 1), False)
             numero_carpeta_de(i) = CInt(carpeta_proc(carpeta_proc.Length - 1))
             numero_carpeta_hasta(i) = CInt(carpeta_proc(carpeta_proc.Length - 1))

@@ -10,37 +10,37 @@ Public Class verPatron
         If odt.Rows.Count <> 0 Then
             With odt.Rows(0)
                 ' Fields are read by column position 2 to 14, so reordering the query's columns
-                ' shifts every field.
-                txtD.Text = (.Item(2))
-                txtm.Text = (.Item(3))
-                txtDe.Text = (.Item(4))
-                txtDem.Text = (.Item(5))
-                txtr.Text = (.Item(6))
-                txtD1.Text = (.Item(7))
-                cbxNucleos.Text = (.Item(8))
-                txtGiro.Text = (.Item(9))
+                ' shifts every field. A NULL column is shown empty.
+                txtD.Text = Convert.ToString(.Item(2))
+                txtm.Text = Convert.ToString(.Item(3))
+                txtDe.Text = Convert.ToString(.Item(4))
+                txtDem.Text = Convert.ToString(.Item(5))
+                txtr.Text = Convert.ToString(.Item(6))
+                txtD1.Text = Convert.ToString(.Item(7))
+                cbxNucleos.Text = Convert.ToString(.Item(8))
+                txtGiro.Text = Convert.ToString(.Item(9))
                 ' The stored sequence must equal a radio caption exactly. With no match, the
                 ' designer default PGSE/PGSTE stays checked. The radio captions are not renamed by
                 ' renombreObjetosIdioma, so translation does not break this match.
-                If (.Item(10)) = rbPGSE.Text Then
+                If Convert.ToString(.Item(10)) = rbPGSE.Text Then
                     rbPGSE.Checked = True
-                ElseIf (.Item(10)) = rbDTSE.Text Then
+                ElseIf Convert.ToString(.Item(10)) = rbDTSE.Text Then
                     rbDTSE.Checked = True
-                ElseIf (.Item(10)) = rbDTSEBPP.Text Then
+                ElseIf Convert.ToString(.Item(10)) = rbDTSEBPP.Text Then
                     rbDTSEBPP.Checked = True
-                ElseIf (.Item(10)) = rbSTEBPP.Text Then
+                ElseIf Convert.ToString(.Item(10)) = rbSTEBPP.Text Then
                     rbSTEBPP.Checked = True
                 End If
                 ' Any value other than exactly "Rectangular", including an empty one, shows the
                 ' sine shape.
-                If (.Item(11)) = "Rectangular" Then
+                If Convert.ToString(.Item(11)) = "Rectangular" Then
                     rbRectangular.Checked = True
                 Else
                     rbSeno.Checked = True
                 End If
-                txtTemp_patron.Text = (.Item(12))
-                txtDminBPP.Text = (.Item(13))
-                txtNombre.Text = (.Item(14))
+                txtTemp_patron.Text = Convert.ToString(.Item(12))
+                txtDminBPP.Text = Convert.ToString(.Item(13))
+                txtNombre.Text = Convert.ToString(.Item(14))
             End With
         End If
     End Sub
