@@ -1,4 +1,4 @@
-﻿Imports System.Threading
+Imports System.Threading
 
 ''' <summary>
 ''' MDI container whose child screens are hosted inside Panel2 of the split container, one per
