@@ -7,7 +7,8 @@ export MONO_IOMAP=all LANG=es_ES.UTF-8
 packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
 log=$(mktemp)
 status=0
-mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
+# A new home keeps the saved settings of one run from the next.
+HOME=$(mktemp -d) mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
     tests/PELBETOR.Tests/bin/Debug/net48/PELBETOR.Tests.dll \
     tests/PelbeTor.Library.Tests/bin/Debug/net48/PelbeTor.Library.Tests.dll -parallel none -noshadow \
     | tee "$log" || status=$?

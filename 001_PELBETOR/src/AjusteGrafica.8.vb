@@ -56,6 +56,7 @@ Partial Public Class ajusteGrafica
             Try
 
                 Dim gfx As XGraphics = XGraphics.FromPdfPage(pdf.AddPage())
+                PdfFonts.Install()
                 Dim Fuente As XFont = New XFont("Verdana", 16, XFontStyle.Bold) 'Tamaño de la fuente
                 '####Titulo
                 If My.Settings.Idioma = 1 Then
@@ -258,7 +259,7 @@ Partial Public Class ajusteGrafica
 
 
             'TERMINA LA PARTE DE LAS PÁGINAS PDF
-            Dim document As String = System.IO.Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath) + "\\TEMP\\doctemp.pdf"
+            Dim document As String = System.IO.Path.Combine(LegacyEnvironment.DataDirectory, "TEMP", "doctemp.pdf")
             pdf.Save(document)
             Dim frmEnsayo As New visorPDF()
             frmEnsayo.StartPosition = FormStartPosition.CenterScreen

@@ -452,6 +452,9 @@ Friend Module CatalogDetailLayout
             AddHandler grid.DataBindingComplete, Sub(s As Object, e As DataGridViewBindingCompleteEventArgs)
                                                      syncLayout()
                                                  End Sub
+            ' Mono's grid raises none of these when a reload refills the same table, so the
+            ' navigator's list also reruns the layout, once the grid has taken the change.
+            AddHandler navigator.BindingSource.ListChanged, Sub() If window.IsHandleCreated Then window.BeginInvoke(syncLayout)
             ' The prompt is drawn after the grid's own painting, so it appears over the empty cell
             ' area.
             AddHandler grid.Paint,

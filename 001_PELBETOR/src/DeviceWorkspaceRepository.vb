@@ -44,14 +44,15 @@ Public NotInheritable Class DeviceWorkspaceRepository
 
     Public Function AddPath(folder As String) As DataTable
         Dim NormalizedFolder As String = NormalizePath(folder)
-        If Not Directory.Exists(NormalizedFolder) Then Throw New DirectoryNotFoundException("No existe la carpeta de trabajo: " & NormalizedFolder)
         Using FileLock As New DeviceWorkspaceFileLock(StoreFilename)
             Dim ExpectedHash As String = Nothing
             Dim Document As XmlDocument = ReadDocument(ExpectedHash)
             Dim Profile As XmlElement = FindOrCreateProfile(Document)
             ' Adding a folder that is already listed, ignoring case, writes nothing and returns
-            ' the list as it is.
+            ' the list as it is; only a new folder must exist (a case-sensitive file system would
+            ' not find the listed folder under another case).
             If FindPath(Profile, NormalizedFolder) Is Nothing Then
+                If Not Directory.Exists(NormalizedFolder) Then Throw New DirectoryNotFoundException("No existe la carpeta de trabajo: " & NormalizedFolder)
                 AppendPath(Profile, NormalizedFolder, DateTime.Now)
                 ' The first folder added becomes current; later ones leave the current folder
                 ' unchanged.
@@ -292,12 +293,13 @@ Public NotInheritable Class DeviceWorkspaceRepository
     Private Shared Function NormalizePath(folder As String) As String
         If String.IsNullOrWhiteSpace(folder) Then Throw New ArgumentException("Selecciona una carpeta de trabajo.", "folder")
         Dim Value As String = folder.Trim()
-        ' Only "X:\" or "X:/" drive roots and UNC paths are accepted. "C:folder" and relative
+        ' Only "X:\" or "X:/" drive roots, UNC paths and, on Linux, "/" roots are accepted. "C:folder" and relative
         ' paths are rejected before GetFullPath could resolve them against the working directory.
         Dim HasDriveRoot As Boolean = Value.Length >= 3 AndAlso Char.IsLetter(Value(0)) AndAlso Value(1) = ":"c AndAlso
             (Value(2) = Path.DirectorySeparatorChar OrElse Value(2) = Path.AltDirectorySeparatorChar)
         Dim HasUncRoot As Boolean = Value.StartsWith("\\", StringComparison.Ordinal) OrElse Value.StartsWith("//", StringComparison.Ordinal)
-        If Not HasDriveRoot AndAlso Not HasUncRoot Then Throw New ArgumentException("La carpeta de trabajo debe ser una ruta absoluta.", "folder")
+        Dim HasUnixRoot As Boolean = Path.DirectorySeparatorChar = "/"c AndAlso Value.StartsWith("/", StringComparison.Ordinal)
+        If Not HasDriveRoot AndAlso Not HasUncRoot AndAlso Not HasUnixRoot Then Throw New ArgumentException("La carpeta de trabajo debe ser una ruta absoluta.", "folder")
         Dim NormalizedPath As String = Path.GetFullPath(Value)
         Dim RootPath As String = Path.GetPathRoot(NormalizedPath)
         ' Roots keep their trailing separator, so "C:\" stays "C:\" while "C:\Work\" becomes

@@ -25,7 +25,9 @@ Public Class StudioForm
     Private Shared ReadOnly BufferProperty As PropertyInfo = GetType(Control).GetProperty("DoubleBuffered", BindingFlags.Instance Or BindingFlags.NonPublic)
     ''' <summary>
     ''' This is the non-public CreateControl(Boolean) overload. If the runtime has no such overload
-    ''' (Mono), this is Nothing and the public CreateControl() is used instead.
+    ''' (Mono), this is Nothing and the handle is created hidden instead; Mono's CreateControl()
+    ''' does nothing while the form is hidden, and it raises Load before mapping a form whose
+    ''' handle already exists.
     ''' </summary>
     Private Shared ReadOnly CreateHiddenControls As MethodInfo = GetType(Control).GetMethod("CreateControl", BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {GetType(Boolean)}, Nothing)
 
@@ -91,7 +93,7 @@ Public Class StudioForm
             Try
                 ' True asks for child controls to be created even while they are still hidden.
                 If CreateHiddenControls Is Nothing Then
-                    CreateControl()
+                    If Not IsHandleCreated Then CreateHandle()
                 Else
                     CreateHiddenControls.Invoke(Me, New Object() {True})
                 End If
@@ -100,6 +102,16 @@ Public Class StudioForm
             End Try
         End If
         MyBase.SetVisibleCore(value)
+    End Sub
+
+    Protected Overrides Sub SetClientSizeCore(ByVal x As Integer, ByVal y As Integer)
+        ' Mono's Form clamps the requested client size with MinimumSize, which bounds the outer
+        ' window, so there the outer size is set instead.
+        If CreateHiddenControls Is Nothing Then
+            Size = SizeFromClientSize(New Size(x, y))
+        Else
+            MyBase.SetClientSizeCore(x, y)
+        End If
     End Sub
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)

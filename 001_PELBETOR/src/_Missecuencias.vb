@@ -75,6 +75,8 @@ Public Class _Missecuencias
                 .Open()
                 ' Edits and navigator deletions change only odt until this Update writes them to
                 ' the database.
+                ' An edit typed into a record box stays pending in its row until EndEdit.
+                BindingSource1.EndEdit()
                 oda.Update(odt)
                 .Close()
             End With

@@ -83,6 +83,8 @@ Public Class _Nucleos
                 .Open()
                 ' Writes only rows added, changed or deleted since the fill; edits stay pending in
                 ' odt until this button is pressed.
+                ' An edit typed into a record box stays pending in its row until EndEdit.
+                BindingSource1.EndEdit()
                 oda.Update(odt)
                 .Close()
             End With

@@ -96,6 +96,8 @@ Public Class _Patrones
                 ' Writes every added, changed or deleted row in odt through the builder's
                 ' commands. It reuses the connection and adapter from the last cargarPatrones
                 ' call.
+                ' An edit typed into a record box stays pending in its row until EndEdit.
+                BindingSource1.EndEdit()
                 oda.Update(odt)
                 .Close()
             End With

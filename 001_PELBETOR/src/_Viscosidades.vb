@@ -85,6 +85,8 @@ Public Class _Viscosidades
                 .Open()
                 ' Writes every row added, changed or deleted in odt since the load, including rows
                 ' removed with the navigator's delete button. Nothing is saved until this runs.
+                ' An edit typed into a record box stays pending in its row until EndEdit.
+                BindingSource1.EndEdit()
                 oda.Update(odt)
                 .Close()
             End With

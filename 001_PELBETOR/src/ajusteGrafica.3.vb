@@ -397,9 +397,10 @@ Partial Public Class ajusteGrafica
         Me.dgvPuntos.Columns(10).Visible = False
         Me.dgvPuntos.Columns(11).Visible = False
 
-        Me.dgvPuntos.Columns(0).Width = 50
-        Me.dgvPuntos.Columns(1).Width = 50
-        Me.dgvPuntos.Columns(2).Width = 50
+        ' Mono refuses a width below MinimumWidth, which the fit layout sets; .NET raised it to the minimum.
+        Me.dgvPuntos.Columns(0).Width = Math.Max(50, Me.dgvPuntos.Columns(0).MinimumWidth)
+        Me.dgvPuntos.Columns(1).Width = Math.Max(50, Me.dgvPuntos.Columns(1).MinimumWidth)
+        Me.dgvPuntos.Columns(2).Width = Math.Max(50, Me.dgvPuntos.Columns(2).MinimumWidth)
         muestra_grafica()
         renombrearDGV()
     End Sub
@@ -481,8 +482,9 @@ Partial Public Class ajusteGrafica
     End Sub
     'Defino el evento que se va a producir cuando haga click en la tabla 
     Private Sub dgvPuntos_CellStateChanged(sender As Object, e As DataGridViewCellStateChangedEventArgs) Handles dgvPuntos.CellStateChanged
-        ' A row value of -1 suppresses redrawing while the grid state changes.
-        If filadgvPuntos <> -1 Then
+        ' A row value of -1 suppresses redrawing while the grid state changes. Under Mono the grid
+        ' clears its selection when the closing window disposes it, after the plot is gone.
+        If filadgvPuntos <> -1 AndAlso Not Me.Disposing Then
             muestra_grafica()
         End If
 

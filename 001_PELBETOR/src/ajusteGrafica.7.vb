@@ -44,6 +44,7 @@ Partial Public Class ajusteGrafica
         Dim gfx As XGraphics = XGraphics.FromPdfPage(page)
 
 
+        PdfFonts.Install()
         Dim fuente As XFont = New XFont("Verdana", 16, XFontStyle.Bold)
 
         ' calculoPosicion gives X = mH + nH·dH + modo and Y = mV + nV·dV. For example

@@ -291,6 +291,7 @@ Partial Class ajusteGrafica
 		'
 		'DataGridView1
 		'
+		Me.DataGridView1.AllowUserToAddRows = False
 		Me.DataGridView1.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
 		Me.DataGridView1.Location = New System.Drawing.Point(282, 314)
 		Me.DataGridView1.Name = "DataGridView1"
@@ -300,6 +301,7 @@ Partial Class ajusteGrafica
 		'
 		'DataGridView2
 		'
+		Me.DataGridView2.AllowUserToAddRows = False
 		Me.DataGridView2.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
 		Me.DataGridView2.Location = New System.Drawing.Point(282, 134)
 		Me.DataGridView2.Name = "DataGridView2"

@@ -42,14 +42,18 @@ Public Class opcionesInformeGraficapdf
             If volver Then
                 Me.Close()
             Else
-                ' Owner must be a parámetrosDifusion, or the cast throws. Arguments must follow
-                ' Imprimir_PFD's parameter order.
+                ' The owner is the fit window (ajusteGrafica) or a parámetrosDifusion. Arguments
+                ' must follow each Imprimir_PFD's parameter order.
+                If TypeOf Me.Owner Is ajusteGrafica Then
+                    DirectCast(Me.Owner, ajusteGrafica).Imprimir_PFD(chkDatosGrInvestigacion.Checked, chkLogotipo.Checked, chkNombre.Checked, chkTelefono.Checked, chkeMail.Checked, txtTitulo.Text, txtAsunto.Text, txtKeywords.Text)
+                Else
                 DirectCast(Me.Owner, parámetrosDifusion).Imprimir_PFD(chkDatosGrInvestigacion.Checked, chkLogotipo.Checked, _
                                                           chkNombre.Checked, chkTelefono.Checked, _
                                                           chkeMail.Checked, txtTitulo.Text, txtAsunto.Text, txtKeywords.Text, _
                                                           chkCExperimento.Checked, chkGRegresion.Checked, chkPuntos.Checked, _
                                                           chkMuestra.Checked, chkPatrón.Checked, chkFViscos.Checked, _
                                                           chkDifusion.Checked, chkFTamaño.Checked)
+                End If
                 Me.Close()
             End If
         End If
@@ -81,13 +85,17 @@ Public Class opcionesInformeGraficapdf
     End Sub
 
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
-        ' Same Owner precondition. The report is produced before the dialog closes.
+        ' Same owners. The report is produced before the dialog closes.
+        If TypeOf Me.Owner Is ajusteGrafica Then
+            DirectCast(Me.Owner, ajusteGrafica).Imprimir_PFD(chkDatosGrInvestigacion.Checked, chkLogotipo.Checked, chkNombre.Checked, chkTelefono.Checked, chkeMail.Checked, txtTitulo.Text, txtAsunto.Text, txtKeywords.Text)
+        Else
         DirectCast(Me.Owner, parámetrosDifusion).Imprimir_PFD(chkDatosGrInvestigacion.Checked, chkLogotipo.Checked, _
                                                           chkNombre.Checked, chkTelefono.Checked, _
                                                           chkeMail.Checked, txtTitulo.Text, txtAsunto.Text, txtKeywords.Text, _
                                                           chkCExperimento.Checked, chkGRegresion.Checked, chkPuntos.Checked, _
                                                           chkMuestra.Checked, chkPatrón.Checked, chkFViscos.Checked, _
                                                           chkDifusion.Checked, chkFTamaño.Checked)
+        End If
         Me.Close()
     End Sub
 

@@ -72,6 +72,7 @@ Partial Public Class parámetrosDifusion
                 ' whichever page is current.
                 Dim gfx As XGraphics = XGraphics.FromPdfPage(Pdocument.AddPage())
                 ''PágIINA 1
+                PdfFonts.Install()
                 Dim tamaño_titulo As New XFont("Verdana", 16, XFontStyle.Bold)
                 gfx.DrawString("Informe", tamaño_titulo, XBrushes.Black, calculoPosicion(50, 120, 0, 0, 0, 0, 370), XStringFormats.Center)
                 gfx.DrawString(Now.ToShortDateString.ToString, tamaño_titulo, XBrushes.Black, calculoPosicion(50, 100, 20, 0, 1, 0, 370), XStringFormats.Center)
@@ -881,11 +882,10 @@ Partial Public Class parámetrosDifusion
                 Catch ex As Exception
 
                 End Try
-                ' Visual Basic strings have no escape sequences, so \\ here is two backslashes.
-                ' The TEMP folder must already exist in the program folder. The fixed name means
+                ' The TEMP folder of the data folder is made by LegacyEnvironment. The fixed name means
                 ' each report overwrites the previous one, and saving throws if the file is held
                 ' open elsewhere, which ends in the outer Catch.
-                Dim Ruta As String = System.IO.Path.GetDirectoryName(Application.ExecutablePath) & "\\TEMP\\doctemp.pdf"
+                Dim Ruta As String = System.IO.Path.Combine(LegacyEnvironment.DataDirectory, "TEMP", "doctemp.pdf")
 
                 'Fin Para crear el documento
                 Pdocument.Save(Ruta)

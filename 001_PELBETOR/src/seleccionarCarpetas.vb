@@ -120,11 +120,11 @@ Public Class seleccionarCarpetas
       Else
          ' A message is shown only for Idioma 1, 2 or 3. The combos are cleared in every case.
          If My.Settings.Idioma = 1 Then
-            MessageBox.Show("El número inicial tiene que ser mayor que el final, pruebe de nuevo", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show("El número inicial tiene que ser menor que el final, pruebe de nuevo", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
          ElseIf My.Settings.Idioma = 2 Then
-            MessageBox.Show("Initial number must be higher than final number, try again", "Information", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show("Initial number must be lower than final number, try again", "Information", MessageBoxButtons.OK, MessageBoxIcon.Information)
          ElseIf My.Settings.Idioma = 3 Then
-            MessageBox.Show("Die erste Zahl darft größer als die letzte Zahl, versuchen Sie es noch ein mal", "Information", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show("Die erste Zahl muss kleiner als die letzte Zahl sein, versuchen Sie es noch ein mal", "Information", MessageBoxButtons.OK, MessageBoxIcon.Information)
          End If
          cbxDe.Text = ""
          cbxHasta.Text = ""
@@ -160,7 +160,7 @@ Public Class seleccionarCarpetas
          cbxHasta.Enabled = False
          Button1.Enabled = True
       Else
-         MessageBox.Show("El número inicial tiene que ser mayor que el final, pruebe de nuevo", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+         MessageBox.Show("El número inicial tiene que ser menor que el final, pruebe de nuevo", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
          cbxDe.Text = ""
          cbxHasta.Text = ""
       End If

@@ -141,7 +141,7 @@ Public Class AnalysisChainTests
         Dim experiment As String = Nothing
         Using main = OpenMain(experiment)
             Dim texts = ChooseRange(main, 7, 0)
-            Assert.Contains(texts, Function(t) t.Contains("Información"))
+            Assert.Contains(texts, Function(t) t.Contains("menor que el final"))
             Assert.False(CBool(Field(main, "bl_yaheseleccionadocarpeta")))
         End Using
     End Sub
@@ -155,12 +155,14 @@ Public Class AnalysisChainTests
             Assert.Equal(1, points.Rows.Count)
             Assert.Equal(-K, CDbl(points.Rows(0)(1)), 3)
             Assert.Equal(1.0, CDbl(points.Rows(0)(3)), 6)
+            window.Close()
         End Using
     End Sub
     ''' <summary>Fit → "Difusión": the diffusion window with standard 2 (H2O, PGSE, rectangular), water at 298,15 K.</summary>
     Private Shared Function Diffusion(window As ajusteGrafica) As parámetrosDifusion
+        Dim before = Application.OpenForms.OfType(Of parámetrosDifusion)().ToArray()
         Assert.Empty(Boxes(Sub() Invoke(window, "tsb_parametros_Click", window, EventArgs.Empty)))
-        Dim form = Application.OpenForms.OfType(Of parámetrosDifusion)().Single()
+        Dim form = Application.OpenForms.OfType(Of parámetrosDifusion)().Except(before).Single()
         DirectCast(Field(form, "Timer1"), Timer).Stop()
         DirectCast(Field(form, "Timer2"), Timer).Stop()
         DirectCast(Field(form, "cbxDNombre"), ComboBox).SelectedIndex = 1
@@ -184,7 +186,8 @@ Public Class AnalysisChainTests
     Public Sub DiffusionCoefficientAndSphereRadiusAgreeWithStejskalTanner()
         Dim experiment As String = Nothing
         Using main = OpenMain(experiment)
-            Dim form = Diffusion(Fit(main))
+            Dim window = Fit(main)
+            Dim form = Diffusion(window)
             Dim row = DirectCast(Field(form, "odtPuntoscalculados"), DataTable).Rows(0)
             ' D1 is read from D[1] in seconds; δ = P30/1000 ms, Δ = D20·1000 ms.
             Assert.Equal(2.0, CDbl(row(6)), 9)
@@ -203,7 +206,74 @@ Public Class AnalysisChainTests
             ' The form carries the friction as text with three significant digits, so the radius
             ' it shows can differ from the exact one by about 0,01 Å.
             Assert.Equal(radius, CDbl(DirectCast(Field(form, "txtResfera"), TextBox).Text), 1)
-            form.Dispose()
+            window.Close()
+        End Using
+    End Sub
+    ''' <summary>The catalogue manager of the fit's user, with the project node clicked: the gestionProyectos it opens.</summary>
+    Private Shared Function OpenSavedProject(user As Integer, name As String) As gestionProyectos
+        Dim manager As New _gestionDatos()
+        manager._identidad_usuario(user)
+        manager.Show()
+        Pump()
+        Dim tree = DirectCast(Field(manager, "tvProyectos"), TreeView)
+        Dim node = tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = name)
+        Assert.Empty(Boxes(Sub() Invoke(manager, "tvProyectos_NodeMouseClick", tree, New TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0))))
+        Return DirectCast(Field(manager, "SplitContainer1"), SplitContainer).Panel2.Controls.OfType(Of gestionProyectos)().Single()
+    End Function
+
+    <Fact>
+    Public Sub SaveFromTheFitListsTheProjectInTheCatalogue()
+        Dim experiment As String = Nothing
+        Using main = OpenMain(experiment)
+            Dim window = Fit(main)
+            DirectCast(Field(window, "tstb_NombreProyecto"), ToolStripTextBox).Text = "Ajuste sintético"
+            ' Save validates the ramp start box, which fits again before the rows are stored.
+            Assert.Empty(Boxes(Sub() Invoke(window, "GuardarToolStripButton_Click", window, EventArgs.Empty)))
+            Dim project = OpenSavedProject(CInt(Field(window, "id_usuario")), "Ajuste sintético")
+            Dim lines = DirectCast(Field(project, "dgvRectas"), DataGridView)
+            Assert.Equal(1, lines.Rows.Count)
+            Assert.Equal("Recta 1@6,40", CStr(lines.Rows(0).Cells("Nombrerecta").Value))
+            Assert.Equal(-K, CDbl(lines.Rows(0).Cells("m").Value), 3)
+            project.FindForm().Dispose()
+            ' Closing the fit must tear it down without a handler touching the disposed plot.
+            window.Close()
+            Assert.True(window.IsDisposed)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveFromTheDiffusionWindowListsTheProjectInTheCatalogue()
+        Dim experiment As String = Nothing
+        Using main = OpenMain(experiment)
+            Dim window = Fit(main)
+            DirectCast(Field(window, "tstb_NombreProyecto"), ToolStripTextBox).Text = "Difusión sintética"
+            Dim form = Diffusion(window)
+            ' Save validates every box; the solvent radius has no default.
+            DirectCast(Field(form, "txtrd"), TextBox).Text = "1,4"
+            Assert.Empty(Boxes(Sub() Invoke(form, "GuardarToolStripButton_Click", form, EventArgs.Empty)))
+            Dim project = OpenSavedProject(CInt(Field(window, "id_usuario")), "Difusión sintética")
+            Assert.Equal(1, DirectCast(Field(project, "dgvRectas"), DataGridView).Rows.Count)
+            project.FindForm().Dispose()
+            window.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReturnToTheFitAndContinueResumesTheSameDiffusionWindow()
+        Dim experiment As String = Nothing
+        Using main = OpenMain(experiment)
+            Dim window = Fit(main)
+            Dim form = Diffusion(window)
+            Dim count = Application.OpenForms.OfType(Of parámetrosDifusion)().Count()
+            Invoke(form, "Button4_Click", form, EventArgs.Empty)
+            Assert.False(form.Visible)
+            Assert.True(window.Visible)
+            ' The fit is unchanged, so "Difusión" brings back the window with its results.
+            Assert.Empty(Boxes(Sub() Invoke(window, "tsb_parametros_Click", window, EventArgs.Empty)))
+            Assert.Equal(count, Application.OpenForms.OfType(Of parámetrosDifusion)().Count())
+            Assert.True(form.Visible)
+            Assert.Equal(1, DirectCast(Field(form, "odtD_calculado"), DataTable).Rows.Count)
+            window.Close()
         End Using
     End Sub
 End Class

@@ -121,4 +121,32 @@ Public Class CatalogueTests
             Assert.Empty(boxes)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub OwnSequenceAddedThroughTheDialogIsRenamedAndDeleted()
+        NewDataFolder()
+        Using watch = WatchMessageBoxes(), editor As New _Missecuencias
+            editor.usuario(1)
+            editor.Show() : Pump()
+            Click(editor, "ToolStripButton2")
+            Dim dialog = editor.OwnedForms.OfType(Of secuenciasPropias)().Single()
+            For Each pair In {"txtNombre:propia", "txtDe:D20+P30", "txtDem:P30"}
+                Find(Of TextBox)(dialog, pair.Split(":"c)(0)).Text = pair.Split(":"c)(1)
+            Next
+            Click(dialog, "btnAceptar")
+            Assert.Equal(1, Grid(editor, "dgvMisecuencia").Rows.Cast(Of DataGridViewRow)().Count(Function(r) Equals(r.Cells(2).Value, "PROPIA")))
+
+            ' Edited as the user does: typed into the record box, which is left for the next one.
+            Find(Of TextBox)(editor, "txtNombre").Focus()
+            Find(Of TextBox)(editor, "txtNombre").Text = "RENOMBRADA"
+            Find(Of TextBox)(editor, "txtFecha").Focus() : Pump()
+            Click(editor, "ToolStripButton1")
+            Assert.Equal("RENOMBRADA", Scalar("select Nombredelasecuencia from misecuencia where id_usuario = 1"))
+
+            Click(editor, "BindingNavigatorDeleteItem")
+            Click(editor, "ToolStripButton1")
+            Assert.Equal(0L, Scalar("select count(*) from misecuencia"))
+            Assert.Empty(boxes)
+        End Using
+    End Sub
 End Class

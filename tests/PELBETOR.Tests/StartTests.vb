@@ -4,7 +4,7 @@ Public Class StartTests
         Dim home = Path.Combine(Path.GetTempPath(), "pelbetor-home-" & Guid.NewGuid().ToString("N"))
         Using program = StartProgram(home, "--help", "bruker")
             Try
-                Assert.True(WaitForWindow("Centro de ayuda", 90))
+                Assert.True(WaitForWindow(program, "Centro de ayuda", 90))
             Finally
                 program.Kill()
             End Try
@@ -16,7 +16,7 @@ Public Class StartTests
         Dim home = Path.Combine(Path.GetTempPath(), "pelbetor-home-" & Guid.NewGuid().ToString("N"))
         Using program = StartProgram(home)
             Try
-                Assert.True(WaitForWindow("PelbeTor Legacy", 90))
+                Assert.True(WaitForWindow(program, "PelbeTor Legacy", 90))
                 Dim data = Path.Combine(home, ".local", "share", "PelbeTorLegacy")
                 Assert.True(File.Exists(Path.Combine(data, "PelbeTor.sqlite")))
                 Assert.False(File.Exists(Path.Combine(data, "errors.log")))

@@ -6,6 +6,8 @@ Imports System.Threading
 ''' </summary>
 Public Module TestSupport
     Public ReadOnly ProgramFolder As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(TestSupport).Assembly.Location), "..", "..", "..", "..", "..", "001_PELBETOR", "src", "bin", "Debug", "net48"))
+    ''' <summary>The windows that existed when each program was started, by process id.</summary>
+    Private ReadOnly WindowsBefore As New Dictionary(Of Integer, String())()
 
     ''' <summary>Makes a new data folder holding the shipped seed and points the program at it.</summary>
     Public Function NewDataFolder() As String
@@ -17,21 +19,32 @@ Public Module TestSupport
     End Function
 
     Public Function StartProgram(home As String, ParamArray arguments As String()) As Process
+        Dim before = WindowIds(".")
         Dim command = "HOME=""" & home & """ MONO_IOMAP=all mono """ & Path.Combine(ProgramFolder, "PELBETOR.exe") & """ " & String.Join(" ", arguments.Select(Function(a) """" & a & """"))
-        Return Process.Start(New ProcessStartInfo("env", command) With {.UseShellExecute = False, .WorkingDirectory = ProgramFolder})
+        Dim program = Process.Start(New ProcessStartInfo("env", command) With {.UseShellExecute = False, .WorkingDirectory = ProgramFolder})
+        WindowsBefore(program.Id) = before
+        Return program
     End Function
 
-    Public Function WaitForWindow(title As String, seconds As Integer) As Boolean
+    ''' <summary>
+    ''' Waits for a new window whose title holds the text. Mono marks no window with its process,
+    ''' so a window counts as the program's when it did not exist before the program started.
+    ''' </summary>
+    Public Function WaitForWindow(program As Process, title As String, seconds As Integer) As Boolean
         Dim deadline = DateTime.Now.AddSeconds(seconds)
         Do While DateTime.Now < deadline
-            Using search = Process.Start(New ProcessStartInfo("xdotool", "search --name """ & title & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-                Dim found = search.StandardOutput.ReadToEnd()
-                search.WaitForExit()
-                If found.Trim().Length > 0 Then Return True
-            End Using
+            If WindowIds(title).Except(WindowsBefore(program.Id)).Any() Then Return True
             Thread.Sleep(500)
         Loop
         Return False
+    End Function
+
+    Private Function WindowIds(title As String) As String()
+        Using search = Process.Start(New ProcessStartInfo("xdotool", "search --name """ & title & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim found = search.StandardOutput.ReadToEnd()
+            search.WaitForExit()
+            Return found.Split({ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
+        End Using
     End Function
 
     ''' <summary>Lets queued window messages run, so shown forms lay out and paint.</summary>
