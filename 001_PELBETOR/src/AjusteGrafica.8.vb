@@ -259,7 +259,7 @@ Partial Public Class ajusteGrafica
 
 
             'TERMINA LA PARTE DE LAS PÁGINAS PDF
-            Dim document As String = System.IO.Path.Combine(LegacyEnvironment.DataDirectory, "TEMP", "doctemp.pdf")
+            Dim document As String = System.IO.Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath) + "\\TEMP\\doctemp.pdf"
             pdf.Save(document)
             Dim frmEnsayo As New visorPDF()
             frmEnsayo.StartPosition = FormStartPosition.CenterScreen

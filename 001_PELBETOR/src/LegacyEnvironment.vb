@@ -27,6 +27,8 @@ Public Module LegacyEnvironment
 
         Directory.CreateDirectory(_dataDirectory)
         Directory.CreateDirectory(Path.Combine(_dataDirectory, "TEMP"))
+        ' The reports and their viewer use TEMP\doctemp.pdf in the program folder.
+        Directory.CreateDirectory(Path.Combine(Application.StartupPath, "TEMP"))
 
         ' An existing SQLite database is never replaced. An Access file in the data folder is
         ' migrated; only without one is the starter database copied.

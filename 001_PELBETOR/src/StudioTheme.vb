@@ -231,7 +231,9 @@ Module StudioTheme
                 box.TextAlign = HorizontalAlignment.Center
             End If
         ElseIf TypeOf control Is ComboBox Then
-            CType(control, ComboBox).FlatStyle = FlatStyle.Flat
+            ' Mono paints no border round a flat combo, so a white one on a white card only shows its
+            ' arrow; there the standard style keeps the box visible.
+            CType(control, ComboBox).FlatStyle = If(Type.GetType("Mono.Runtime") Is Nothing, FlatStyle.Flat, FlatStyle.Standard)
             control.BackColor = Color.White
         End If
     End Sub

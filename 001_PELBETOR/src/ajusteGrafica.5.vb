@@ -167,6 +167,8 @@ Partial Public Class ajusteGrafica
                 End Try
             Next
 
+            ' Unbound first: under Mono a bound grid keeps its old rows through Clear and rebinding.
+            Me.dgvPuntos.DataSource = Nothing
             Me.odtPuntos.Clear()
 
             ' Detached while the grids are rebuilt so that filling them does not fire the handler.

@@ -93,12 +93,15 @@ Partial Public Class ajusteGrafica
         End If
 
 
-        ' The file is named after the title and saved relative to the current working directory.
-        ' Process.Start then opens it with the program associated with .pdf.
-        Dim pdfNombre As String = titulo & ".pdf"
+        ' Saved as the other reports are, to TEMP\doctemp.pdf beside the program, and shown in the
+        ' report viewer, which opens it with the program associated with .pdf.
+        Dim pdfNombre As String = Path.Combine(Application.StartupPath, "TEMP", "doctemp.pdf")
         pdf.Save(pdfNombre)
         '  ## guardar y abrir
-        System.Diagnostics.Process.Start(pdfNombre)
+        Dim verpdf As New visorPDF()
+        verpdf.StartPosition = FormStartPosition.CenterScreen
+        Me.AddOwnedForm(verpdf)
+        verpdf.Show()
     End Sub
 
     ''' <summary>
@@ -115,8 +118,8 @@ Partial Public Class ajusteGrafica
 
     Private Sub APostScriptToolStripMenuItem_Click_1(sender As Object, e As EventArgs) Handles APostScriptToolStripMenuItem.Click
 
-        ' Kept so the Finally block puts the caller's culture back even when writing the file
-        ' throws.
+        ' Kept so the ramp box is read in the caller's culture after the switch to en-US below,
+        ' and so the Finally block puts that culture back even when writing the file throws.
         Dim temp As CultureInfo = Thread.CurrentThread.CurrentCulture
 
         Try
@@ -414,9 +417,9 @@ Partial Public Class ajusteGrafica
                             y_Ajuste = y_AjusteAnterior + (ratio * (x_Ajuste - x_AjusteAnterior))
 
                             ' The 0.08 and 0.04 branches compute the same value as the line above.
-                            If CDbl(tstbStartG2.Text) = 0.08 Then
+                            If Convert.ToDouble(tstbStartG2.Text, temp) = 0.08 Then
                                 y_Ajuste = y_AjusteAnterior + (ratio * (x_Ajuste - x_AjusteAnterior))
-                            ElseIf CDbl(tstbStartG2.Text) = 0.04 Then
+                            ElseIf Convert.ToDouble(tstbStartG2.Text, temp) = 0.04 Then
                                 y_Ajuste = y_AjusteAnterior + (ratio * (x_Ajuste - x_AjusteAnterior))
                             ElseIf tstbStartG2.Text = "Sigmoid" Then
 
@@ -424,39 +427,34 @@ Partial Public Class ajusteGrafica
 
                             x_AjusteAnterior = x_Ajuste
 
-                            Dim x As Double = 0.12
                             x_Ajuste += 12
                             For Each rowDatos As DataGridViewRow In dgvDatos.Rows
                                 ' A circle is drawn only for rows of this group whose cell 7 is
                                 ' ticked. Rows of the group without the tick still advance x
                                 ' further down, so they leave a gap.
                                 If rowDatos.Cells(0).Value = CDbl(numPuntosPelbeTor(0)) - 1 AndAlso rowDatos.Cells(7).Value Then
-                                    If CDbl(tstbStartG2.Text) = 0.1 Then ' Disminución Exponencial
+                                    If Convert.ToDouble(tstbStartG2.Text, temp) = 0.1 Then ' Disminución Exponencial
                                         ' Same axis scale as the ticks: y = 2004 + 250 × value.
                                         ' For example -3.0 gives 1254.
                                         y_Ajuste = 2004 + rowDatos.Cells(4).Value * 250
-                                    ElseIf CDbl(tstbStartG2.Text) = 0.08 Then ' Disminución linearl
+                                    ElseIf Convert.ToDouble(tstbStartG2.Text, temp) = 0.08 Then ' Disminución linearl
+                                        ' At its own G² (cell 1) on the axis of the line: 1800 units a unit from 120.
+                                        x_Ajuste = CInt(120 + rowDatos.Cells(1).Value * 1800)
                                         y_Ajuste = 2000 + rowDatos.Cells(4).Value * 250
-                                    ElseIf CDbl(tstbStartG2.Text) = 0.04 Then ' Sigmoid
+                                    ElseIf Convert.ToDouble(tstbStartG2.Text, temp) = 0.04 Then ' Sigmoid
                                         y_Ajuste = 2004 + rowDatos.Cells(4).Value * 250
                                     End If
                                     writer.WriteLine(x_Ajuste & " " & y_Ajuste & " Pl")
                                 End If
 
                                 If rowDatos.Cells(0).Value = CDbl(numPuntosPelbeTor(0)) - 1 Then
-                                    If CDbl(tstbStartG2.Text) = 0.1 Then
+                                    If Convert.ToDouble(tstbStartG2.Text, temp) = 0.1 Then
                                         y_AjusteAnterior = y_Ajuste
                                         x_AjusteAnterior = x_Ajuste
                                         ' Steps grow by 23 per point: 40, 63, 86… from x=146.
                                         x_Ajuste = x_Ajuste + 40 + (controlPuntosTexto * 23)
                                         y_Ajuste = y_AjusteAnterior + (ratio * (x_Ajuste - x_AjusteAnterior))
-                                    ElseIf CDbl(tstbStartG2.Text) = 0.08 Then
-                                        ' Here x_AjusteAnterior stays 134, so x_Ajuste = x²·1796 +
-                                        ' 134. For example x=0.12 gives 160 and x=0.16 gives 180.
-                                        x_Ajuste = CInt(((x * x) * (1930 - x_AjusteAnterior)) + x_AjusteAnterior)
-                                        y_Ajuste = y_AjusteAnterior + (ratio * 0.95 * (x_Ajuste + x_AjusteAnterior) + 50)
-                                        x += 0.04
-                                    ElseIf CDbl(tstbStartG2.Text) = 0.04 Then
+                                    ElseIf Convert.ToDouble(tstbStartG2.Text, temp) = 0.04 Then
                                         y_AjusteAnterior = y_Ajuste
                                         x_AjusteAnterior = x_Ajuste
                                         ' Steps grow by 10 per point: 10, 20, 30…

@@ -882,10 +882,11 @@ Partial Public Class parámetrosDifusion
                 Catch ex As Exception
 
                 End Try
-                ' The TEMP folder of the data folder is made by LegacyEnvironment. The fixed name means
+                ' Visual Basic strings have no escape sequences, so \\ here is two backslashes.
+                ' LegacyEnvironment makes the TEMP folder in the program folder. The fixed name means
                 ' each report overwrites the previous one, and saving throws if the file is held
                 ' open elsewhere, which ends in the outer Catch.
-                Dim Ruta As String = System.IO.Path.Combine(LegacyEnvironment.DataDirectory, "TEMP", "doctemp.pdf")
+                Dim Ruta As String = System.IO.Path.GetDirectoryName(Application.ExecutablePath) & "\\TEMP\\doctemp.pdf"
 
                 'Fin Para crear el documento
                 Pdocument.Save(Ruta)

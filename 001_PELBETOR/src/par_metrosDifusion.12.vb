@@ -400,16 +400,18 @@ Partial Class parámetrosDifusion
         field.Visible = True
         field.MaximumSize = Size.Empty
 
-        ' The field is hosted undocked and keeps its own height; only its width follows the host,
-        ' and it is updated on resize and on font change.
+        ' The field is hosted undocked and keeps its own height; it is placed at the host's left
+        ' edge, centred vertically, and its width follows the host. The location it brings from the
+        ' designer is not kept, so the bounds are set again on resize and on font change.
         Dim host = New Panel With {.Dock = DockStyle.Fill, .Margin = New Padding(0)}
         field.Dock = DockStyle.None
         field.Anchor = AnchorStyles.Left Or AnchorStyles.Right
         field.Margin = New Padding(0)
         host.Controls.Add(field)
         ' These handlers capture field and host, so each field tracks its own host.
-        AddHandler host.SizeChanged, Sub() field.Width = host.ClientSize.Width
-        AddHandler field.FontChanged, Sub() field.Width = host.ClientSize.Width
+        Dim fitField As New EventHandler(Sub(sender, e) field.SetBounds(0, Math.Max(0, (host.ClientSize.Height - field.Height) \ 2), host.ClientSize.Width, field.Height))
+        AddHandler host.SizeChanged, fitField
+        AddHandler field.FontChanged, fitField
         layout.Controls.Add(host, 1, 0)
 
         Return layout

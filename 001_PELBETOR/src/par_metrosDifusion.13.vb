@@ -51,13 +51,15 @@ Partial Class parámetrosDifusion
         actionButton.Anchor = AnchorStyles.Left Or AnchorStyles.Right
         actionButton.Margin = New Padding(0)
         host.Controls.Add(actionButton)
-        ' Centres the button by giving the host half the leftover space as padding on each side.
+        ' Centres the button by giving the host half the leftover space as padding on each side and
+        ' moving the button there, as it arrives with its designer location.
         ' Example: a 200x40 host with a 120x30 button gets padding 40, 5, 40, 5. Math.Max keeps
         ' the padding at zero when the button is larger than the host.
         Dim fitButton As New System.EventHandler(Sub(sender, e)
                                                      Dim horizontalPadding = Math.Max(0, CInt((host.Width - actionButton.Width) / 2))
                                                      Dim verticalPadding = Math.Max(0, CInt((host.Height - actionButton.Height) / 2))
                                                      host.Padding = New Padding(horizontalPadding, verticalPadding, horizontalPadding, verticalPadding)
+                                                     actionButton.Location = New Drawing.Point(horizontalPadding, verticalPadding)
                                                  End Sub)
         AddHandler host.SizeChanged, fitButton
         ' Runs once now, because SizeChanged only fires on the next resize; the handler ignores
@@ -523,11 +525,13 @@ Partial Class parámetrosDifusion
         field.Margin = New Padding(0)
         fieldHost.Controls.Add(field)
         ' Same centring as ScientificActionHost. It is also hooked to FontChanged because a new
-        ' font changes the text box height.
+        ' font changes the text box height. The field is moved into the padded area, as it arrives
+        ' with its designer location, and kept no wider than the host.
         Dim fitValue As New System.EventHandler(Sub(sender, e)
                                                     Dim horizontalPadding = Math.Max(0, CInt((fieldHost.Width - field.Width) / 2))
                                                     Dim verticalPadding = Math.Max(0, CInt((fieldHost.Height - field.Height) / 2))
                                                     fieldHost.Padding = New Padding(horizontalPadding, verticalPadding, horizontalPadding, verticalPadding)
+                                                    field.SetBounds(horizontalPadding, verticalPadding, Math.Min(field.Width, fieldHost.ClientSize.Width), field.Height)
                                                 End Sub)
         AddHandler fieldHost.SizeChanged, fitValue
         AddHandler field.FontChanged, fitValue

@@ -1,5 +1,5 @@
 Public Class visorPDF
-    Private ReadOnly ReportPath As String = System.IO.Path.Combine(LegacyEnvironment.DataDirectory, "TEMP", "doctemp.pdf")
+    Private ReadOnly ReportPath As String = System.IO.Path.Combine(Application.StartupPath, "TEMP", "doctemp.pdf")
 
     Private Sub visorPDF_Load(sender As Object, e As EventArgs) Handles Me.Load
         ReportPathTextBox.Text = ReportPath

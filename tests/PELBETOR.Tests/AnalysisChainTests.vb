@@ -276,4 +276,30 @@ Public Class AnalysisChainTests
             window.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub DroppingOneFitOnAnotherMergesTheLinesWithoutABlankRow()
+        Dim experiment As String = Nothing
+        Using main = OpenMain(experiment)
+            Dim source = Fit(main)
+            Assert.Empty(Boxes(Sub() Invoke(main, "tsbCalcular_Click", main, EventArgs.Empty)))
+            Dim target = main.OwnedForms.OfType(Of ajusteGrafica)().Single(Function(f) f IsNot source)
+            ' What Timer1_Tick hands to DoDragDrop when both buttons are held on the source's graph.
+            Dim dragged = DirectCast(Field(source, "odtDatos"), DataTable).Copy()
+            dragged.TableName = CStr(Field(source, "numero_forms"))
+            Dim plot = Field(target, "zgcGrafica")
+            Dim drop As New DragEventArgs(New DataObject(dragged), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None)
+            Invoke(target, "zgcGrafica_DragEnter", plot, drop)
+            Assert.Equal(DragDropEffects.Copy, drop.Effect)
+            Assert.Empty(Boxes(Sub() Invoke(target, "zgcGrafica_DragDrop", plot, drop)))
+            Dim points = DirectCast(Field(target, "odtPuntos"), DataTable)
+            Assert.Equal({"Recta 1@6,40", "Recta 2@6,40"}, points.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))))
+            Assert.All(points.Rows.Cast(Of DataRow)(), Sub(r) Assert.Equal(-K, CDbl(r(1)), 3))
+            ' The grid shows the two lines and no empty row after them.
+            Dim grid = DirectCast(Field(target, "dgvPuntos"), DataGridView)
+            Assert.Equal({"Recta 1@6,40", "Recta 2@6,40"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Recta").Value)))
+            source.Close()
+            target.Close()
+        End Using
+    End Sub
 End Class

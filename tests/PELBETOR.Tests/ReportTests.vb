@@ -39,33 +39,117 @@ Public Class ReportTests
         Return fit
     End Function
 
-    ''' <summary>The fit window and, through its Difusión button, the diffusion window.</summary>
+    ''' <summary>The fit window and, through its Difusión button, the diffusion window filled so it computes D: standard H2O, PGSE, rectangular, water at 298,15 K.</summary>
     Private Shared Function OpenDiffusionWindow(fit As PELBETOR.ajusteGrafica) As PELBETOR.parámetrosDifusion
         DirectCast(Member(fit, "tsb_parametros"), ToolStripButton).PerformClick()
         Pump()
-        Return Application.OpenForms.OfType(Of PELBETOR.parámetrosDifusion)().Last()
+        Dim form = Application.OpenForms.OfType(Of PELBETOR.parámetrosDifusion)().Last()
+        DirectCast(Member(form, "Timer1"), Timer).Stop()
+        DirectCast(Member(form, "Timer2"), Timer).Stop()
+        DirectCast(Member(form, "cbxDNombre"), ComboBox).SelectedIndex = 1
+        DirectCast(Member(form, "rbPGSE"), RadioButton).Checked = True
+        DirectCast(Member(form, "rbRec"), RadioButton).Checked = True
+        DirectCast(Member(form, "txtTemp_muestra"), TextBox).Text = "298,15"
+        DirectCast(Member(form, "chkMismonucleo"), CheckBox).Checked = True
+        DirectCast(Member(form, "cbxNucleo"), ComboBox).SelectedIndex = 0
+        Invoke(form, "txtTemp_muestra_Validating", form, New ComponentModel.CancelEventArgs())
+        Invoke(form, "btnAceptarM_Click", form, EventArgs.Empty)
+        Invoke(form, "Timer1_Tick", form, EventArgs.Empty)
+        DirectCast(Member(form, "cbxFluido"), ComboBox).SelectedIndex = 0
+        Invoke(form, "cbxFluido_SelectedIndexChanged", form, EventArgs.Empty)
+        Invoke(form, "Timer2_Tick", form, EventArgs.Empty)
+        Return form
     End Function
 
     <Fact>
-    Public Sub DiffusionPdfReportHoldsTheFitSlopeInTheDataFolder()
+    Public Sub DiffusionPdfReportHoldsTheSlopeAndTheDiffusionCoefficient()
         Dim folder = NewDataFolder()
         Dim fit = OpenFitWindow(folder)
         Dim diffusion = OpenDiffusionWindow(fit)
         Try
+            Dim report = Path.Combine(Application.StartupPath, "TEMP", "doctemp.pdf")
+            File.Delete(report)
             Invoke(diffusion, "APDFToolStripMenuItem_Click", Nothing, EventArgs.Empty)
             Dim options = Application.OpenForms.OfType(Of PELBETOR.opcionesInformeGraficapdf)().Last()
             DirectCast(Member(options, "chkPuntos"), CheckBox).Checked = True
+            DirectCast(Member(options, "chkDifusion"), CheckBox).Checked = True
             DirectCast(Member(options, "btnAceptar"), Button).PerformClick()
             Pump()
-            Dim report = Path.Combine(folder, "TEMP", "doctemp.pdf")
             Assert.True(Application.OpenForms.OfType(Of PELBETOR.visorPDF)().Any())
             Using pdftotext = Process.Start(New ProcessStartInfo("pdftotext", """" & report & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
                 Dim text = pdftotext.StandardOutput.ReadToEnd()
                 Assert.Contains("Puntos ajustados en el proyecto", text)
                 Assert.Contains((-2.5).ToString(CultureInfo.CurrentCulture), text)
+                ' Stejskal–Tanner against the H2O standard (D 2,299, m −18,325, Δ 50, δ 1,5) with the synthetic δ 2 ms, Δ 50 ms.
+                Dim coefficient = CDbl(DirectCast(Member(diffusion, "odtD_calculado"), DataTable).Rows(0)(2))
+                Assert.Equal(-2.5 / ((2 / 1.5) ^ 2 * (50 - 2 / 3) / (50 - 1.5 / 3)) * 2.299 / -18.325, coefficient, 9)
+                Assert.Contains(coefficient.ToString(CultureInfo.CurrentCulture), text)
             End Using
         Finally
-            fit.Hide()
+            fit.Close()
+        End Try
+    End Sub
+
+    ''' <summary>Runs the action while a timer answers each modal window it opens: a file dialog is accepted, a message box closed; returns the message texts.</summary>
+    Private Shared Function Answer(action As Action) As List(Of String)
+        Dim texts As New List(Of String)
+        Using answerer As New Timer With {.Interval = 200}
+            AddHandler answerer.Tick, Sub()
+                                          For Each open As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                              ' Mono's message box keeps its text in msgbox_text.
+                                              Dim message = open.GetType().GetField("msgbox_text", Flags)
+                                              If message Is Nothing Then
+                                                  DirectCast(open.AcceptButton, Button).PerformClick()
+                                              Else
+                                                  texts.Add(CStr(message.GetValue(open)))
+                                                  open.Close()
+                                              End If
+                                          Next
+                                      End Sub
+            answerer.Start()
+            action()
+        End Using
+        Return texts
+    End Function
+
+    <Fact>
+    Public Sub FitPdfReportOpensTheViewerWhichReportsAMissingReader()
+        Dim folder = NewDataFolder()
+        Dim fit = OpenFitWindow(folder)
+        Try
+            Dim report = Path.Combine(Application.StartupPath, "TEMP", "doctemp.pdf")
+            File.Delete(report)
+            Invoke(fit, "APDFToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+            Dim options = Application.OpenForms.OfType(Of PELBETOR.opcionesInformeGraficapdf)().Last()
+            DirectCast(Member(options, "btnAceptar"), Button).PerformClick()
+            Pump()
+            Assert.True(File.Exists(report))
+            Dim viewer = Application.OpenForms.OfType(Of PELBETOR.visorPDF)().Last()
+            ' No xdg-open on this machine: the viewer's own message instead of a crash.
+            Dim texts = Answer(Sub() DirectCast(Member(viewer, "OpenPdfButton"), Button).PerformClick())
+            Assert.Contains(texts, Function(t) t.StartsWith("No se ha podido abrir el lector PDF"))
+            viewer.Close()
+        Finally
+            fit.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PostScriptExportFromTheFitWindowHoldsThePlot()
+        Dim folder = NewDataFolder()
+        Dim fit = OpenFitWindow(folder)
+        Try
+            Dim target = Path.Combine(folder, "ajuste.ps")
+            DirectCast(Member(fit, "sfdExcel"), SaveFileDialog).FileName = target
+            Assert.Empty(Answer(Sub() Invoke(fit, "APostScriptToolStripMenuItem_Click_1", Nothing, EventArgs.Empty)))
+            Dim postScript = File.ReadAllText(target)
+            Assert.StartsWith("%!PS-Adobe-3.0 EPSF-3.0", postScript)
+            ' The fit line, and the first and last points at x = 120 + 1800·G², y = 2000 + 250·ln(I/Io).
+            Assert.Contains("120 2010 Pa 1800 -628 Pd Draw", postScript)
+            Assert.Contains("132 2000 Pl", postScript)
+            Assert.Contains("857 1748 Pl", postScript)
+        Finally
+            fit.Close()
         End Try
     End Sub
 
@@ -82,7 +166,7 @@ Public Class ReportTests
             Assert.Contains("0.4096", sheet)
             Assert.Contains("-1.008", sheet)
         Finally
-            fit.Hide()
+            fit.Close()
         End Try
     End Sub
 End Class
