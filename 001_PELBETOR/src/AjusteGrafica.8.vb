@@ -358,6 +358,10 @@ Partial Public Class ajusteGrafica
 
     Private Sub tstbStartG2_Validated(sender As Object, e As EventArgs) Handles tstbStartG2.Validated
 
+        ' Mono validates every child when a window closes, so only a start the user edited is
+        ' recalculated here.
+        If Not tstbStartG2.Modified Then Exit Sub
+        tstbStartG2.Modified = False
         calcular_pendiente()
 
     End Sub

@@ -23,6 +23,7 @@ Partial Public Class ModernPlotControl
     Private axisX As ModernLinearAxis
     Private axisY As ModernLinearAxis
     Private lastHoverTick As Integer
+    Private lastHoverLocation As Point
     Private lastDataFingerprint As Long
     ''' <summary>
     ''' Marks that a fingerprint exists, so a first sync whose fingerprint happens to equal the
@@ -159,8 +160,8 @@ Partial Public Class ModernPlotControl
         controller.BindMouseDown(OxyMouseButton.Left, OxyModifierKeys.Alt, PlotCommands.PanAt)
         controller.BindMouseDown(OxyMouseButton.Right, PlotCommands.PanAt)
         controller.BindMouseDown(OxyMouseButton.Middle, PlotCommands.PanAt)
-        ' The Down arrow key resets zoom and pan and rebuilds the model.
-        controller.BindKeyDown(OxyKey.Down, New DelegatePlotCommand(Of OxyKeyEventArgs)(
+        ' The Home key resets zoom and pan and rebuilds the model.
+        controller.BindKeyDown(OxyKey.Home, New DelegatePlotCommand(Of OxyKeyEventArgs)(
             Sub(view, activeController, input)
                 ResetInspection()
                 input.Handled = True
@@ -670,10 +671,13 @@ Partial Public Class ModernPlotControl
 
         UpdateInspectionCursor(New Point(e.X, e.Y), Control.ModifierKeys)
         Dim now As Integer = Environment.TickCount
-        ' Tooltip lookups run at most once per 30 ms. Widening to Long keeps the subtraction from
+        ' Tooltip lookups run at most once per 30 ms while the pointer stays within the 18-pixel
+        ' snap radius of the last lookup; a move beyond it is looked up at once, so the tooltip never
+        ' keeps describing a sample the pointer has left. Widening to Long keeps the subtraction from
         ' overflowing when TickCount wraps to negative.
-        If Math.Abs(CLng(now) - CLng(lastHoverTick)) < 30 Then Return
-        lastHoverTick = now
+        If Math.Abs(CLng(now) - CLng(lastHoverTick)) < 30 AndAlso
+           (e.X - lastHoverLocation.X) ^ 2 + (e.Y - lastHoverLocation.Y) ^ 2 <= 324 Then Return
+        lastHoverTick = now : lastHoverLocation = e.Location
 
         Dim description = DescribeNearestOriginalPoint(New PointF(e.X, e.Y))
         If description.Length > 0 AndAlso IsShowPointValues Then

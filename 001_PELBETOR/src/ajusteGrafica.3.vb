@@ -431,6 +431,15 @@ Partial Public Class ajusteGrafica
         Dim index As String() = Me.dgvPuntos.Rows(int).Cells(3).Value.ToString.Split(" "c)(1).Split("@"c)
         Me.dgvDatos.Columns(7).Visible = True
         Dim otro_indicador As Boolean
+        ' Mono also refuses to hide the row at the currency manager's position, which follows only a
+        ' set current cell; so the current cell first moves to a row of the chosen line.
+        For j As Integer = 0 To Me.odtDatos.Rows.Count - 1
+            If Me.odtDatos.Rows(j).Item(0) = CType(index(0), Double) - 1 Then
+                Me.dgvDatos.Rows(j).Visible = True
+                Me.dgvDatos.CurrentCell = Me.dgvDatos.Rows(j).Cells(7)
+                Exit For
+            End If
+        Next
         For j As Integer = 0 To Me.odtDatos.Rows.Count - 1
             ' The label carries line number q + 1, so 1 is subtracted to match column 0.
             otro_indicador = Not (Me.odtDatos.Rows(j).Item(0) = CType(index(0), Double) - 1)

@@ -520,18 +520,17 @@ Partial Class parámetrosDifusion
             .Dock = DockStyle.Fill,
             .Margin = New Padding(1, 0, 1, 0)
         }
-        field.Dock = DockStyle.None
-        field.Anchor = AnchorStyles.Left Or AnchorStyles.Right
+        ' Docked, so the host padding set below centres it; an anchored field ignores that padding
+        ' and keeps its designer position, which lies outside the host.
+        field.Dock = DockStyle.Top
         field.Margin = New Padding(0)
         fieldHost.Controls.Add(field)
         ' Same centring as ScientificActionHost. It is also hooked to FontChanged because a new
-        ' font changes the text box height. The field is moved into the padded area, as it arrives
-        ' with its designer location, and kept no wider than the host.
+        ' font changes the text box height.
         Dim fitValue As New System.EventHandler(Sub(sender, e)
                                                     Dim horizontalPadding = Math.Max(0, CInt((fieldHost.Width - field.Width) / 2))
                                                     Dim verticalPadding = Math.Max(0, CInt((fieldHost.Height - field.Height) / 2))
                                                     fieldHost.Padding = New Padding(horizontalPadding, verticalPadding, horizontalPadding, verticalPadding)
-                                                    field.SetBounds(horizontalPadding, verticalPadding, Math.Min(field.Width, fieldHost.ClientSize.Width), field.Height)
                                                 End Sub)
         AddHandler fieldHost.SizeChanged, fitValue
         AddHandler field.FontChanged, fitValue

@@ -110,8 +110,12 @@ Public Class AuditTests
                 Dim result = ReadResult(Path.Combine(output, "smoke-result.json"))
                 Assert.Equal("complete", CStr(result("status")))
                 Assert.Equal(If(CBool(result("passed")), 0, 1), program.ExitCode)
-                ' The device working-folder contracts run first and hold under Mono.
-                Assert.Contains(CType(result("checks"), Object()).Cast(Of Dictionary(Of String, Object))(), Function(check) check.ContainsKey("name") AndAlso CStr(check("name")).StartsWith("Local device working folders") AndAlso CBool(check("passed")))
+                ' Every phase up to the diffusion parameter form holds under Mono, from the device
+                ' working-folder contracts through modern plot hover, the attenuation fit and warning repair.
+                Dim checks = CType(result("checks"), Object()).Cast(Of Dictionary(Of String, Object))().ToArray()
+                For Each phase In {"Local device working folders", "SQLite scientific catalogs", "OxyPlot controller, coordinate and selection compatibility", "Original attenuation regression", "Original diffusion parameter form", "Warning repair boundaries and absent-value compatibility"}
+                    Assert.Contains(checks, Function(check) check.ContainsKey("name") AndAlso CStr(check("name")).StartsWith(phase) AndAlso CBool(check("passed")))
+                Next
             Finally
                 If Not program.HasExited Then program.Kill()
             End Try
