@@ -258,6 +258,9 @@ Partial Public Class ajusteGrafica
             footer.ColumnStyles.Add(New ColumnStyle(SizeType.Absolute, 144.0F))
             footer.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 100.0F))
             footer.ColumnStyles.Add(New ColumnStyle(SizeType.Absolute, 254.0F))
+            ' The one row fills the footer. Left auto-sized, Mono sizes it from the button's
+            ' current height (56 px, docked in the designer's table), not its designed 39 px.
+            footer.RowStyles.Add(New RowStyle(SizeType.Percent, 100.0F))
             btnCancelar.Text = "Cerrar ajuste"
             btnCancelar.Dock = DockStyle.Fill
             btnCancelar.Margin = New Padding(0, 0, 0, 0)

@@ -467,9 +467,11 @@ Partial Class parámetrosDifusion
                 Next
                 dgvPendiente.Columns(9).Visible = False
             End If
-            ' Column 0 keeps its own header and width; only columns 1 and 2 are renamed and given
-            ' minimums.
+            ' Column 0 (Identidad) keeps its own header and width and is hidden again, because
+            ' Mono rebuilds the bound columns when PinScientificBindingContexts assigns the
+            ' binding context; only columns 1 and 2 are renamed and given minimums.
             If dgvD.Columns.Count >= 3 Then
+                dgvD.Columns(0).Visible = False
                 dgvD.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
                 dgvD.Columns(1).HeaderText = "Factor"
                 dgvD.Columns(2).HeaderText = "D · 10⁻⁹ m²/s"
