@@ -21,11 +21,11 @@ Public Class verViscosidad
 
             ' For a language value other than 1, 2 or 3 the combo box keeps its earlier text.
             If My.Settings.Idioma = 1 Then
-                ComboBox1.Text = "Ecuación " & row.Item(8)
+                ComboBox1.Text = "Ecuación " & (CInt(row.Item(8)) + 1)
             ElseIf My.Settings.Idioma = 2 Then
-                ComboBox1.Text = "Equation " & row.Item(8)
+                ComboBox1.Text = "Equation " & (CInt(row.Item(8)) + 1)
             ElseIf My.Settings.Idioma = 3 Then
-                ComboBox1.Text = "Gleichung " & row.Item(8)
+                ComboBox1.Text = "Gleichung " & (CInt(row.Item(8)) + 1)
             End If
 
             If row.Item(8) = 0 Then
