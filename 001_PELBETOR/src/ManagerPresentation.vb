@@ -173,7 +173,9 @@ Friend Module ManagerPresentation
                 End Sub
 
             For index = 0 To pageButtons.Count - 1
-                AddHandler pageButtons(index).Click, Sub() selectPage(index)
+                ' A For variable is one for the whole loop; each button keeps its own copy.
+                Dim pageIndex = index
+                AddHandler pageButtons(index).Click, Sub() selectPage(pageIndex)
             Next
             ' Applies the initial highlight and splitter distance. Page 0 is also created visible.
             selectPage(0)

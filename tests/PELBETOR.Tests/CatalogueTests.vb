@@ -123,6 +123,17 @@ Public Class CatalogueTests
     End Sub
 
     <Fact>
+    Public Sub ManagerSidebarButtonShowsItsOwnPage()
+        NewDataFolder()
+        Using manager As New _gestionDatos
+            manager._identidad_usuario(1)
+            manager.Show() : Pump()
+            Find(Of Button)(manager, "ManagerNavButton1").PerformClick()
+            Assert.True(Find(Of Panel)(manager, "ManagerNavigationPage1").Visible)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OwnSequenceAddedThroughTheDialogIsRenamedAndDeleted()
         NewDataFolder()
         Using watch = WatchMessageBoxes(), editor As New _Missecuencias
