@@ -67,7 +67,17 @@ Partial Public Class Form1
 
         ' The vertical offset puts the strip under the menu and the main toolbar in the top panel,
         ' plus a 4-pixel gap.
+        ' Mono ignores the offset and keeps the new strip at 25 pixels, which clips its items; while
+        ' its row lays the strip out, a nested layout of the panel leaves it at the panel's top,
+        ' behind the menu. So under Mono the strip takes its preferred height first and its row's
+        ' place after.
+        Dim onMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
+        If onMono Then workspaceLocationStrip.Height = workspaceLocationStrip.PreferredSize.Height
         ToolStripContainer1.TopToolStripPanel.Join(workspaceLocationStrip, 0, MenuStrip1.Height + ToolStrip1.Height + 4)
+        If onMono Then
+            Dim topRows = ToolStripContainer1.TopToolStripPanel.Rows
+            workspaceLocationStrip.Location = topRows(topRows.Length - 1).Bounds.Location
+        End If
         AddHandler workspaceLocationStrip.SizeChanged, AddressOf ResizeWorkspaceLocationField
         ' Sizes the combo box once now; after this, only SizeChanged resizes it.
         ResizeWorkspaceLocationField(workspaceLocationStrip, EventArgs.Empty)
