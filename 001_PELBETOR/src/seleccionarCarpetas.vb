@@ -64,6 +64,12 @@ Public Class seleccionarCarpetas
          cbxHasta.DataSource = numero_carpeta_hasta
          cbxDe.Text = ""
          cbxHasta.Text = ""
+         ' Mono keeps the first item selected after Text = "", so choosing that item raised no
+         ' change and left the box blank.
+         If Type.GetType("Mono.Runtime") IsNot Nothing Then
+            cbxDe.SelectedIndex = -1
+            cbxHasta.SelectedIndex = -1
+         End If
          AddHandler cbxDe.SelectedIndexChanged, AddressOf cbxDe_SelectedIndexChanged
          AddHandler cbxHasta.SelectedIndexChanged, AddressOf cbxHasta_SelectedIndexChanged
          Return True
