@@ -376,10 +376,10 @@ Partial Public Class parámetrosDifusion
                             gfx.DrawString(cadena, tamaño_texto_dato_pequeño, XBrushes.Black, New XRect(inicio_alfinalizar, ypos, 50, 50), XStringFormats.TopLeft)
                             ypos = ypos + xpos
 
-                            cadena = "Δ"
+                            cadena = "δ"
                             gfx.DrawString(cadena, tamaño_texto_dato_pequeño, XBrushes.Black, New XRect(inicio, ypos, 50, 50), XStringFormats.TopLeft)
                             inicio_alfinalizar = inicio + 150
-                            cadena = "δ"
+                            cadena = "Δ"
                             gfx.DrawString(cadena, tamaño_texto_dato_pequeño, XBrushes.Black, New XRect(inicio_alfinalizar, ypos, 50, 50), XStringFormats.TopLeft)
                             inicio_alfinalizar = inicio_alfinalizar + 150
                             cadena = "D16"

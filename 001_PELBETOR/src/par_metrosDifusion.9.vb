@@ -347,7 +347,7 @@ Partial Public Class parámetrosDifusion
                                 hoja.Range(textoCelda, Reflection.Missing.Value).Merge(Reflection.Missing.Value)
                                 ' Each peak takes five rows: the label with its number and ppm,
                                 ' then headings m, r and Núcleo over columns 1 to 3, then headings
-                                ' Δ, δ, D1, D16 and Temp over columns 4, 5, 6 and 8. The Temp
+                                ' δ, Δ, D1, D16 and Temp over columns 4, 5, 6 and 8. The Temp
                                 ' column shows the sample temperature box.
                                 hoja.Range(textoCelda, Reflection.Missing.Value).Value = CStr(te.Item(0))
                                 hoja.Range(textoCelda, Reflection.Missing.Value).Font.Bold = True
@@ -425,14 +425,14 @@ Partial Public Class parámetrosDifusion
 
                                 textoCelda = "A" & renglonActual & ":B" & renglonActual
                                 hoja.Range(textoCelda, Reflection.Missing.Value).Merge(Reflection.Missing.Value)
-                                hoja.Range(textoCelda, Reflection.Missing.Value).Value = "Δ"
+                                hoja.Range(textoCelda, Reflection.Missing.Value).Value = "δ"
                                 hoja.Range(textoCelda, Reflection.Missing.Value).Font.Bold = True
                                 hoja.Range(textoCelda, Reflection.Missing.Value).Font.Size = 10
                                 hoja.Range(textoCelda, Reflection.Missing.Value).HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
 
                                 textoCelda = "C" & renglonActual & ":D" & renglonActual
                                 hoja.Range(textoCelda, Reflection.Missing.Value).Merge(Reflection.Missing.Value)
-                                hoja.Range(textoCelda, Reflection.Missing.Value).Value = "δ"
+                                hoja.Range(textoCelda, Reflection.Missing.Value).Value = "Δ"
                                 hoja.Range(textoCelda, Reflection.Missing.Value).Font.Bold = True
                                 hoja.Range(textoCelda, Reflection.Missing.Value).Font.Size = 10
                                 hoja.Range(textoCelda, Reflection.Missing.Value).HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
@@ -1119,7 +1119,7 @@ Partial Public Class parámetrosDifusion
 
                         Rango = "C" & renglonActualImagen & ":D" & renglonActualImagen
                         hoja.Range(Rango, Reflection.Missing.Value).Merge(Reflection.Missing.Value)
-                        hoja.Range(Rango, Reflection.Missing.Value).Value = 2
+                        hoja.Range(Rango, Reflection.Missing.Value).Value = fila.Item(2)
                         hoja.Range(Rango, Reflection.Missing.Value).Font.Bold = False
                         hoja.Range(Rango, Reflection.Missing.Value).Font.Size = 10
                         hoja.Range(Rango, Reflection.Missing.Value).HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft

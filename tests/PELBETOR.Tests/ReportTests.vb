@@ -169,4 +169,29 @@ Public Class ReportTests
             fit.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub DiffusionExcelReportHoldsTheSlopeAndTheDiffusionCoefficient()
+        Dim folder = NewDataFolder()
+        Dim fit = OpenFitWindow(folder)
+        Dim diffusion = OpenDiffusionWindow(fit)
+        Try
+            Invoke(diffusion, "AExcelToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+            Dim options = Application.OpenForms.OfType(Of PELBETOR.opcionesInformeDifusion)().Last()
+            DirectCast(Member(options, "chkPuntos"), CheckBox).Checked = True
+            DirectCast(Member(options, "chkDifusion"), CheckBox).Checked = True
+            DirectCast(Member(options, "chkMuestra"), CheckBox).Checked = True
+            DirectCast(Member(options, "btnAceptar"), Button).PerformClick()
+            Pump()
+            Dim sheet = String.Join(Environment.NewLine, Directory.GetFiles(Path.Combine(folder, "TEMP"), "Excel-*.tsv").Select(AddressOf File.ReadAllText))
+            ' The fit's row m, n, r; n is the intercept of the line, not a constant.
+            Dim fitRow = DirectCast(Member(diffusion, "odt_puntos"), DataTable).Rows(0)
+            Assert.Contains(String.Join(vbTab, "-2.5", "", Convert.ToString(fitRow(2), CultureInfo.InvariantCulture), "", "1"), sheet)
+            ' The sample's δ 2 ms and Δ 50 ms under their own headings.
+            Assert.Contains(String.Join(vbTab, "δ", "", "Δ", "", "D1", "D16", "Temp") & Environment.NewLine & String.Join(vbTab, "2", "", "50", ""), sheet)
+            Assert.Contains("Difusión: " & vbTab & Convert.ToString(DirectCast(Member(diffusion, "odtD_calculado"), DataTable).Rows(0)(2), CultureInfo.InvariantCulture), sheet)
+        Finally
+            fit.Close()
+        End Try
+    End Sub
 End Class
