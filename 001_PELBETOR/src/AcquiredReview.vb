@@ -52,8 +52,13 @@ Namespace Focus
         Public Shared Function Measure(x As Double(), y As Double(), centre As Double, halfWidth As Double) As Row
             Dim result As New Row() With {.Intensity = Double.NaN, .Sigma = Double.NaN, .Snr = Double.NaN}
             If x Is Nothing OrElse y Is Nothing OrElse x.Length = 0 OrElse halfWidth <= 0 Then Return result
-            Dim signal = Enumerable.Range(0, Math.Min(x.Length, y.Length)).Where(Function(i) Math.Abs(x(i) - centre) <= halfWidth).Select(Function(i) y(i)).ToArray()
+            Dim count = Math.Min(x.Length, y.Length)
+            Dim signal = Enumerable.Range(0, count).Where(Function(i) Math.Abs(x(i) - centre) <= halfWidth).Select(Function(i) y(i)).ToArray()
             If signal.Length > 0 Then result.Intensity = signal.Average()
+            ' The points are sorted by x once, so each window's points are found by binary search
+            ' rather than by a scan of the whole spectrum.
+            Dim order = Enumerable.Range(0, count).Where(Function(i) Not Double.IsNaN(x(i))).OrderBy(Function(i) x(i)).ToArray()
+            Dim sorted = order.Select(Function(i) x(i)).ToArray()
             ' Windows are laid from the signal window outwards on both sides, so none overlaps it.
             Dim width = 2 * halfWidth
             Dim means As New List(Of Double)()
@@ -62,8 +67,9 @@ Namespace Focus
                 Dim start = centre + direction * halfWidth
                 Do While If(direction < 0, start - width >= lowest, start + width <= highest)
                     Dim a = Math.Min(start, start + direction * width), b = Math.Max(start, start + direction * width)
-                    Dim values = Enumerable.Range(0, Math.Min(x.Length, y.Length)).Where(Function(i) x(i) > a AndAlso x(i) < b).Select(Function(i) y(i)).ToArray()
-                    If values.Length > 0 Then means.Add(values.Average())
+                    ' The open interval a < x < b.
+                    Dim first = CountBelow(sorted, a, True), last = CountBelow(sorted, b, False)
+                    If last > first Then means.Add(Enumerable.Range(first, last - first).Average(Function(k) y(order(k))))
                     start += direction * width
                 Loop
             Next
@@ -157,6 +163,16 @@ Namespace Focus
             If below.Count > 0 Then result.Below.Add(below.OrderBy(Function(p) p.Value).First().Key)
             result.Detail = mode = 0 AndAlso (above.Count > 0 OrElse below.Count > 0)
             Return result
+        End Function
+
+        ''' <summary>The number of sorted values below the limit, or up to it when inclusive.</summary>
+        Private Shared Function CountBelow(sorted As Double(), limit As Double, inclusive As Boolean) As Integer
+            Dim low = 0, high = sorted.Length
+            Do While low < high
+                Dim middle = (low + high) \ 2
+                If sorted(middle) < limit OrElse (inclusive AndAlso sorted(middle) = limit) Then low = middle + 1 Else high = middle
+            Loop
+            Return low
         End Function
 
         Private Shared Function Median(values As IEnumerable(Of Double)) As Double
