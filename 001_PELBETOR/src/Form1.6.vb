@@ -71,10 +71,9 @@ Partial Public Class Form1
         ' its row lays the strip out, a nested layout of the panel leaves it at the panel's top,
         ' behind the menu. So under Mono the strip takes its preferred height first and its row's
         ' place after.
-        Dim onMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
-        If onMono Then workspaceLocationStrip.Height = workspaceLocationStrip.PreferredSize.Height
+        If RunsOnMono Then workspaceLocationStrip.Height = workspaceLocationStrip.PreferredSize.Height
         ToolStripContainer1.TopToolStripPanel.Join(workspaceLocationStrip, 0, MenuStrip1.Height + ToolStrip1.Height + 4)
-        If onMono Then
+        If RunsOnMono Then
             Dim topRows = ToolStripContainer1.TopToolStripPanel.Rows
             workspaceLocationStrip.Location = topRows(topRows.Length - 1).Bounds.Location
         End If

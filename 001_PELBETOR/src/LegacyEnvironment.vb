@@ -3,6 +3,9 @@ Imports System.IO
 Public Module LegacyEnvironment
     Private _dataDirectory As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "PelbeTorLegacy")
 
+    ''' <summary>True under Mono, where a few Windows Forms paths of the program differ.</summary>
+    Friend ReadOnly RunsOnMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
+
     Public ReadOnly Property DataDirectory As String
         Get
             Return _dataDirectory

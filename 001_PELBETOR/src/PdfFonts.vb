@@ -11,7 +11,7 @@ Friend Class PdfFonts
 
     ''' <summary>Call before the first XFont of a report; the resolver can only be set once.</summary>
     Friend Shared Sub Install()
-        If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso GlobalFontSettings.FontResolver Is Nothing Then
+        If RunsOnMono AndAlso GlobalFontSettings.FontResolver Is Nothing Then
             GlobalFontSettings.FontResolver = New PdfFonts()
         End If
     End Sub

@@ -107,7 +107,7 @@ Public Class StudioForm
     Protected Overrides Sub SetClientSizeCore(ByVal x As Integer, ByVal y As Integer)
         ' Mono's Form clamps the requested client size with MinimumSize, which bounds the outer
         ' window, so there the outer size is set instead.
-        If CreateHiddenControls Is Nothing Then
+        If RunsOnMono Then
             Size = SizeFromClientSize(New Size(x, y))
         Else
             MyBase.SetClientSizeCore(x, y)

@@ -233,7 +233,7 @@ Module StudioTheme
         ElseIf TypeOf control Is ComboBox Then
             ' Mono paints no border round a flat combo, so a white one on a white card only shows its
             ' arrow; there the standard style keeps the box visible.
-            CType(control, ComboBox).FlatStyle = If(Type.GetType("Mono.Runtime") Is Nothing, FlatStyle.Flat, FlatStyle.Standard)
+            CType(control, ComboBox).FlatStyle = If(RunsOnMono, FlatStyle.Standard, FlatStyle.Flat)
             control.BackColor = Color.White
         End If
     End Sub

@@ -428,10 +428,10 @@ Public Class _gestionDatos
     ''' </summary>
     Private Sub AgregarAlPanel(hijo As Form)
         hijo.Tag = hijo.Text
-        If Type.GetType("Mono.Runtime") Is Nothing Then
-            hijo.MdiParent = Me
-        Else
+        If RunsOnMono Then
             hijo.TopLevel = False
+        Else
+            hijo.MdiParent = Me
         End If
         Me.SplitContainer1.Panel2.Controls.Add(hijo)
     End Sub

@@ -66,7 +66,7 @@ Public Class seleccionarCarpetas
          cbxHasta.Text = ""
          ' Mono keeps the first item selected after Text = "", so choosing that item raised no
          ' change and left the box blank.
-         If Type.GetType("Mono.Runtime") IsNot Nothing Then
+         If RunsOnMono Then
             cbxDe.SelectedIndex = -1
             cbxHasta.SelectedIndex = -1
          End If
