@@ -49,24 +49,6 @@ Public Class AnalysisChainTests
         Return experiment
     End Function
 
-    Private Shared Function Field(instance As Object, name As String) As Object
-        ' WithEvents controls are kept in a field named with a leading underscore.
-        Dim found = If(instance.GetType().GetField(name, Flags), instance.GetType().GetField("_" & name, Flags))
-        Return found.GetValue(instance)
-    End Function
-
-    Private Shared Sub SetField(instance As Object, name As String, value As Object)
-        instance.GetType().GetField(name, Flags).SetValue(instance, value)
-    End Sub
-
-    Private Shared Function Invoke(instance As Object, name As String, ParamArray arguments() As Object) As Object
-        Try
-            Return instance.GetType().GetMethod(name, Flags).Invoke(instance, arguments)
-        Catch ex As TargetInvocationException
-            Throw ex.InnerException
-        End Try
-    End Function
-
     ''' <summary>Closes every modal box the action shows and returns the texts it held.</summary>
     Private Shared Function Boxes(action As Action) As List(Of String)
         Dim texts As New List(Of String)
@@ -95,7 +77,7 @@ Public Class AnalysisChainTests
         Dim main As New Form1()
         main.Show()
         Pump()
-        DirectCast(Field(main, "Timer1"), Timer).Stop()
+        DirectCast(Member(main, "Timer1"), Timer).Stop()
         Invoke(main, "cargarDirecctoriosBBDD", Path.GetDirectoryName(experiment))
         Return main
     End Function
@@ -104,7 +86,7 @@ Public Class AnalysisChainTests
     Private Shared Function ChooseRange(main As Form1, first As Integer, last As Integer) As List(Of String)
         Dim dialog As New seleccionarCarpetas()
         dialog.Show(main)
-        Assert.True(dialog.procesadoexperimento(DirectCast(Field(main, "experimento"), experimento())(0), DirectCast(Field(main, "keyItemexperimento"), String())))
+        Assert.True(dialog.procesadoexperimento(DirectCast(Member(main, "experimento"), experimento())(0), DirectCast(Member(main, "keyItemexperimento"), String())))
         SetField(dialog, "int_de", first)
         SetField(dialog, "int_hasta", last)
         Return Boxes(Sub() Invoke(dialog, "Button1_Click", dialog, EventArgs.Empty))
@@ -115,7 +97,7 @@ Public Class AnalysisChainTests
         Assert.Empty(ChooseRange(main, 0, 7))
         SetField(main, "bl_CalcularCDifusion", True)
         Dim picked As New puntoSeleccioando With {.iPt = PeakIndex}
-        Invoke(Field(main, "listapSeleccionado"), "añadir", "0", picked)
+        Invoke(Member(main, "listapSeleccionado"), "añadir", "0", picked)
         Assert.Empty(Boxes(Sub() Invoke(main, "tsbCalcular_Click", main, EventArgs.Empty)))
         Return main.OwnedForms.OfType(Of ajusteGrafica)().Single()
     End Function
@@ -124,10 +106,10 @@ Public Class AnalysisChainTests
     Public Sub TreeClickDrawsTheSpectrumInPpm()
         Dim experiment As String = Nothing
         Using main = OpenMain(experiment)
-            Dim tree = DirectCast(Field(main, "TreeView1"), TreeView)
+            Dim tree = DirectCast(Member(main, "TreeView1"), TreeView)
             Assert.Equal({"1", "2", "3", "4", "5", "6", "7", "8"}, tree.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
             Invoke(main, "TreeView1_NodeMouseClick", tree, New TreeNodeMouseClickEventArgs(tree.Nodes(0).Nodes(0), MouseButtons.Left, 1, 0, 0))
-            Dim pane = DirectCast(Field(main, "ZedGraphControl1"), ZedGraph.ZedGraphControl).GraphPane
+            Dim pane = DirectCast(Member(main, "ZedGraphControl1"), ZedGraph.ZedGraphControl).GraphPane
             Assert.Equal(256, pane.CurveList(0).Points.Count)
             Assert.Equal(10.0, pane.CurveList(0).Points(0).X, 9)
             ' ppm(k) = OFFSET − k·SW_p/(SI·SF) = 10 − 72·0.05
@@ -142,7 +124,7 @@ Public Class AnalysisChainTests
         Using main = OpenMain(experiment)
             Dim texts = ChooseRange(main, 7, 0)
             Assert.Contains(texts, Function(t) t.Contains("menor que el final"))
-            Assert.False(CBool(Field(main, "bl_yaheseleccionadocarpeta")))
+            Assert.False(CBool(Member(main, "bl_yaheseleccionadocarpeta")))
         End Using
     End Sub
 
@@ -151,7 +133,7 @@ Public Class AnalysisChainTests
         Dim experiment As String = Nothing
         Using main = OpenMain(experiment)
             Dim window = Fit(main)
-            Dim points = DirectCast(Field(window, "odtPuntos"), DataTable)
+            Dim points = DirectCast(Member(window, "odtPuntos"), DataTable)
             Assert.Equal(1, points.Rows.Count)
             Assert.Equal(-K, CDbl(points.Rows(0)(1)), 3)
             Assert.Equal(1.0, CDbl(points.Rows(0)(3)), 6)
@@ -163,19 +145,19 @@ Public Class AnalysisChainTests
         Dim before = Application.OpenForms.OfType(Of parámetrosDifusion)().ToArray()
         Assert.Empty(Boxes(Sub() Invoke(window, "tsb_parametros_Click", window, EventArgs.Empty)))
         Dim form = Application.OpenForms.OfType(Of parámetrosDifusion)().Except(before).Single()
-        DirectCast(Field(form, "Timer1"), Timer).Stop()
-        DirectCast(Field(form, "Timer2"), Timer).Stop()
-        DirectCast(Field(form, "cbxDNombre"), ComboBox).SelectedIndex = 1
-        DirectCast(Field(form, "rbPGSE"), RadioButton).Checked = True
-        DirectCast(Field(form, "rbRec"), RadioButton).Checked = True
-        DirectCast(Field(form, "txtTemp_muestra"), TextBox).Text = "298,15"
-        DirectCast(Field(form, "chkMismonucleo"), CheckBox).Checked = True
-        DirectCast(Field(form, "cbxNucleo"), ComboBox).SelectedIndex = 0
+        DirectCast(Member(form, "Timer1"), Timer).Stop()
+        DirectCast(Member(form, "Timer2"), Timer).Stop()
+        DirectCast(Member(form, "cbxDNombre"), ComboBox).SelectedIndex = 1
+        DirectCast(Member(form, "rbPGSE"), RadioButton).Checked = True
+        DirectCast(Member(form, "rbRec"), RadioButton).Checked = True
+        DirectCast(Member(form, "txtTemp_muestra"), TextBox).Text = "298,15"
+        DirectCast(Member(form, "chkMismonucleo"), CheckBox).Checked = True
+        DirectCast(Member(form, "cbxNucleo"), ComboBox).SelectedIndex = 0
         Assert.Empty(Boxes(Sub()
                                Invoke(form, "txtTemp_muestra_Validating", form, New ComponentModel.CancelEventArgs())
                                Invoke(form, "btnAceptarM_Click", form, EventArgs.Empty)
                                Invoke(form, "Timer1_Tick", form, EventArgs.Empty)
-                               DirectCast(Field(form, "cbxFluido"), ComboBox).SelectedIndex = 0
+                               DirectCast(Member(form, "cbxFluido"), ComboBox).SelectedIndex = 0
                                Invoke(form, "cbxFluido_SelectedIndexChanged", form, EventArgs.Empty)
                                Invoke(form, "Timer2_Tick", form, EventArgs.Empty)
                            End Sub))
@@ -188,7 +170,7 @@ Public Class AnalysisChainTests
         Using main = OpenMain(experiment)
             Dim window = Fit(main)
             Dim form = Diffusion(window)
-            Dim row = DirectCast(Field(form, "odtPuntoscalculados"), DataTable).Rows(0)
+            Dim row = DirectCast(Member(form, "odtPuntoscalculados"), DataTable).Rows(0)
             ' D1 is read from D[1] in seconds; δ = P30/1000 ms, Δ = D20·1000 ms.
             Assert.Equal(2.0, CDbl(row(6)), 9)
             Dim slope = CDbl(row(1)), small = CDbl(row(4)), large = CDbl(row(5))
@@ -197,15 +179,15 @@ Public Class AnalysisChainTests
             ' Stejskal–Tanner against the standard (H2O: D 2,299, m −18,325, Δ 50, δ 1,5), rectangular PGSE:
             ' D = m/((δ/δref)²·(Δ−δ/3)/(Δref−δref/3))·Dref/mref ≈ 0,15603 (·10⁻⁹ m²/s for m = −2,5).
             Dim expected = slope / ((small / 1.5) ^ 2 * (large - small / 3) / (50 - 1.5 / 3)) * 2.299 / -18.325
-            Assert.Equal(expected, CDbl(DirectCast(Field(form, "odtD_calculado"), DataTable).Rows(0)(2)), 9)
+            Assert.Equal(expected, CDbl(DirectCast(Member(form, "odtD_calculado"), DataTable).Rows(0)(2)), 9)
             ' Water at 298,15 K: η = 10^(A + B/T + C·T + D·T²)·10⁻³ ≈ 8,908·10⁻⁴ Pa·s; sphere R = kB·T·10⁹/(D·6πη)·10¹⁰ ≈ 15,71 Å.
             Dim t = 298.15
             Dim viscosity = 10 ^ (-24.699813 + 3370.5418 / t + 0.061646383 * t - 0.00005664222 * t * t) * 0.001
-            Assert.Equal(viscosity, CDbl(DirectCast(Field(form, "txtViscosidad"), TextBox).Text), 12)
+            Assert.Equal(viscosity, CDbl(DirectCast(Member(form, "txtViscosidad"), TextBox).Text), 12)
             Dim radius = 1.3806504E-23 * t * 1000000000.0 / expected / (6 * Math.PI * viscosity) * 10000000000.0
             ' The form carries the friction as text with three significant digits, so the radius
             ' it shows can differ from the exact one by about 0,01 Å.
-            Assert.Equal(radius, CDbl(DirectCast(Field(form, "txtResfera"), TextBox).Text), 1)
+            Assert.Equal(radius, CDbl(DirectCast(Member(form, "txtResfera"), TextBox).Text), 1)
             window.Close()
         End Using
     End Sub
@@ -215,10 +197,10 @@ Public Class AnalysisChainTests
         manager._identidad_usuario(user)
         manager.Show()
         Pump()
-        Dim tree = DirectCast(Field(manager, "tvProyectos"), TreeView)
+        Dim tree = DirectCast(Member(manager, "tvProyectos"), TreeView)
         Dim node = tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = name)
         Assert.Empty(Boxes(Sub() Invoke(manager, "tvProyectos_NodeMouseClick", tree, New TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0))))
-        Return DirectCast(Field(manager, "SplitContainer1"), SplitContainer).Panel2.Controls.OfType(Of gestionProyectos)().Single()
+        Return DirectCast(Member(manager, "SplitContainer1"), SplitContainer).Panel2.Controls.OfType(Of gestionProyectos)().Single()
     End Function
 
     <Fact>
@@ -226,11 +208,11 @@ Public Class AnalysisChainTests
         Dim experiment As String = Nothing
         Using main = OpenMain(experiment)
             Dim window = Fit(main)
-            DirectCast(Field(window, "tstb_NombreProyecto"), ToolStripTextBox).Text = "Ajuste sintético"
+            DirectCast(Member(window, "tstb_NombreProyecto"), ToolStripTextBox).Text = "Ajuste sintético"
             ' Save validates the ramp start box, which fits again before the rows are stored.
             Assert.Empty(Boxes(Sub() Invoke(window, "GuardarToolStripButton_Click", window, EventArgs.Empty)))
-            Dim project = OpenSavedProject(CInt(Field(window, "id_usuario")), "Ajuste sintético")
-            Dim lines = DirectCast(Field(project, "dgvRectas"), DataGridView)
+            Dim project = OpenSavedProject(CInt(Member(window, "id_usuario")), "Ajuste sintético")
+            Dim lines = DirectCast(Member(project, "dgvRectas"), DataGridView)
             Assert.Equal(1, lines.Rows.Count)
             Assert.Equal("Recta 1@6,40", CStr(lines.Rows(0).Cells("Nombrerecta").Value))
             Assert.Equal(-K, CDbl(lines.Rows(0).Cells("m").Value), 3)
@@ -246,13 +228,13 @@ Public Class AnalysisChainTests
         Dim experiment As String = Nothing
         Using main = OpenMain(experiment)
             Dim window = Fit(main)
-            DirectCast(Field(window, "tstb_NombreProyecto"), ToolStripTextBox).Text = "Difusión sintética"
+            DirectCast(Member(window, "tstb_NombreProyecto"), ToolStripTextBox).Text = "Difusión sintética"
             Dim form = Diffusion(window)
             ' Save validates every box; the solvent radius has no default.
-            DirectCast(Field(form, "txtrd"), TextBox).Text = "1,4"
+            DirectCast(Member(form, "txtrd"), TextBox).Text = "1,4"
             Assert.Empty(Boxes(Sub() Invoke(form, "GuardarToolStripButton_Click", form, EventArgs.Empty)))
-            Dim project = OpenSavedProject(CInt(Field(window, "id_usuario")), "Difusión sintética")
-            Assert.Equal(1, DirectCast(Field(project, "dgvRectas"), DataGridView).Rows.Count)
+            Dim project = OpenSavedProject(CInt(Member(window, "id_usuario")), "Difusión sintética")
+            Assert.Equal(1, DirectCast(Member(project, "dgvRectas"), DataGridView).Rows.Count)
             project.FindForm().Dispose()
             window.Close()
         End Using
@@ -272,7 +254,7 @@ Public Class AnalysisChainTests
             Assert.Empty(Boxes(Sub() Invoke(window, "tsb_parametros_Click", window, EventArgs.Empty)))
             Assert.Equal(count, Application.OpenForms.OfType(Of parámetrosDifusion)().Count())
             Assert.True(form.Visible)
-            Assert.Equal(1, DirectCast(Field(form, "odtD_calculado"), DataTable).Rows.Count)
+            Assert.Equal(1, DirectCast(Member(form, "odtD_calculado"), DataTable).Rows.Count)
             window.Close()
         End Using
     End Sub
@@ -285,18 +267,18 @@ Public Class AnalysisChainTests
             Assert.Empty(Boxes(Sub() Invoke(main, "tsbCalcular_Click", main, EventArgs.Empty)))
             Dim target = main.OwnedForms.OfType(Of ajusteGrafica)().Single(Function(f) f IsNot source)
             ' What Timer1_Tick hands to DoDragDrop when both buttons are held on the source's graph.
-            Dim dragged = DirectCast(Field(source, "odtDatos"), DataTable).Copy()
-            dragged.TableName = CStr(Field(source, "numero_forms"))
-            Dim plot = Field(target, "zgcGrafica")
+            Dim dragged = DirectCast(Member(source, "odtDatos"), DataTable).Copy()
+            dragged.TableName = CStr(Member(source, "numero_forms"))
+            Dim plot = Member(target, "zgcGrafica")
             Dim drop As New DragEventArgs(New DataObject(dragged), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None)
             Invoke(target, "zgcGrafica_DragEnter", plot, drop)
             Assert.Equal(DragDropEffects.Copy, drop.Effect)
             Assert.Empty(Boxes(Sub() Invoke(target, "zgcGrafica_DragDrop", plot, drop)))
-            Dim points = DirectCast(Field(target, "odtPuntos"), DataTable)
+            Dim points = DirectCast(Member(target, "odtPuntos"), DataTable)
             Assert.Equal({"Recta 1@6,40", "Recta 2@6,40"}, points.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))))
             Assert.All(points.Rows.Cast(Of DataRow)(), Sub(r) Assert.Equal(-K, CDbl(r(1)), 3))
             ' The grid shows the two lines and no empty row after them.
-            Dim grid = DirectCast(Field(target, "dgvPuntos"), DataGridView)
+            Dim grid = DirectCast(Member(target, "dgvPuntos"), DataGridView)
             Assert.Equal({"Recta 1@6,40", "Recta 2@6,40"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("Recta").Value)))
             source.Close()
             target.Close()

@@ -71,14 +71,14 @@ Public Class LandedPiecesTests
         Using dialog As New PELBETOR.nuevaViscosidad()
             dialog.Show()
             Pump()
-            Field(Of TextBox)(dialog, "txtNombre").Text = "Disolvente de prueba"
-            Field(Of ComboBox)(dialog, "ComboBox1").SelectedIndex = 1
-            Field(Of RadioButton)(dialog, "rbtBd").Checked = True
-            Field(Of TextBox)(dialog, "txtA").Text = "-1,5"
-            Field(Of TextBox)(dialog, "txtB").Text = "375,25"
-            Field(Of TextBox)(dialog, "txtT_min").Text = "270,5"
-            Field(Of TextBox)(dialog, "txtT_max").Text = "330"
-            Assert.Empty(Answering(Sub() Field(Of Button)(dialog, "btnAceptar").PerformClick()))
+            Member(Of TextBox)(dialog, "txtNombre").Text = "Disolvente de prueba"
+            Member(Of ComboBox)(dialog, "ComboBox1").SelectedIndex = 1
+            Member(Of RadioButton)(dialog, "rbtBd").Checked = True
+            Member(Of TextBox)(dialog, "txtA").Text = "-1,5"
+            Member(Of TextBox)(dialog, "txtB").Text = "375,25"
+            Member(Of TextBox)(dialog, "txtT_min").Text = "270,5"
+            Member(Of TextBox)(dialog, "txtT_max").Text = "330"
+            Assert.Empty(Answering(Sub() Member(Of Button)(dialog, "btnAceptar").PerformClick()))
             Assert.True(dialog.IsDisposed OrElse Not dialog.Visible)
         End Using
         Using fit = NewFit(), diffusion = NewDiffusion(fit)
@@ -100,8 +100,8 @@ Public Class LandedPiecesTests
         Using dialog As New PELBETOR.nuevaViscosidad()
             dialog.Show()
             Pump()
-            Field(Of TextBox)(dialog, "txtA").Text = "1"
-            Dim boxes = Answering(Sub() Field(Of Button)(dialog, "btnAceptar").PerformClick())
+            Member(Of TextBox)(dialog, "txtA").Text = "1"
+            Dim boxes = Answering(Sub() Member(Of Button)(dialog, "btnAceptar").PerformClick())
             Assert.Equal(1, boxes.Count)
             Assert.True(dialog.Visible)
         End Using
@@ -113,7 +113,7 @@ Public Class LandedPiecesTests
         NewDataFolder()
         Using main As New PELBETOR.Form1()
             ShowAnswering(main)
-            Dim strip = Field(Of ToolStrip)(main, "ToolStrip1")
+            Dim strip = Member(Of ToolStrip)(main, "ToolStrip1")
             Dim menu = DirectCast(strip.Items("WorkspaceCatalogueMenu"), ToolStripDropDownButton)
             ' Opening the menu lays it out; it must not fail before any item is chosen.
             menu.ShowDropDown()
@@ -128,7 +128,7 @@ Public Class LandedPiecesTests
                     opened.Add(item.Name & " -> SmallMoleculeWorkbench")
                 End Try
             Next
-            Dim tray = Field(Of ContextMenuStrip)(main, "ContextMenuStrip1")
+            Dim tray = Member(Of ContextMenuStrip)(main, "ContextMenuStrip1")
             For Each item In {"ToolStripMenuItem2", "ToolStripMenuItem3"}
                 opened.Add(item & " -> " & String.Join(",", OpenedBy(Sub() tray.Items(item).PerformClick())))
             Next
@@ -146,7 +146,7 @@ Public Class LandedPiecesTests
         Using fit = NewFit()
             Dim temp = Path.Combine(PELBETOR.LegacyEnvironment.DataDirectory, "TEMP")
             ' The report exports the lines marked "Mostrar", as the user marks them in the grid.
-            Field(Of DataGridView)(fit, "dgvPuntos").Rows(0).Cells("Mostrar").Value = True
+            Member(Of DataGridView)(fit, "dgvPuntos").Rows(0).Cells("Mostrar").Value = True
             Dim boxes = Answering(Sub() fit.imprimir_Excel(False, False, False, False, False))
             Assert.Empty(boxes)
             Dim sheet = String.Join(vbLf, Directory.GetFiles(temp, "*.tsv").Select(Function(file) IO.File.ReadAllText(file)))
@@ -188,7 +188,7 @@ Public Class LandedPiecesTests
             ShowAnswering(main)
             Invoke(main, "leer_procs", experiment)
             Invoke(main, "leer_1r", experiment)
-            Dim plot = Field(Of PELBETOR.ModernPlotControl)(main, "ZedGraphControl1")
+            Dim plot = Member(Of PELBETOR.ModernPlotControl)(main, "ZedGraphControl1")
             Assert.Equal(1, plot.GraphPane.CurveList.Count)
             ' The capture reads the screen, so the whole window must lie on it.
             main.Location = Point.Empty
@@ -208,7 +208,7 @@ Public Class LandedPiecesTests
     Public Sub FitPlotImageIsDrawnAtTheRequestedSize()
         NewDataFolder()
         Using fit = NewFit()
-            Dim plot = Field(Of PELBETOR.ModernPlotControl)(fit, "zgcGrafica")
+            Dim plot = Member(Of PELBETOR.ModernPlotControl)(fit, "zgcGrafica")
             plot.Dock = DockStyle.None
             plot.Size = New Size(420, 310)
             Using image = DirectCast(plot.GetImage(), Bitmap)
@@ -237,7 +237,7 @@ Public Class LandedPiecesTests
         fit.directoriodp(Path.GetTempPath(), "Ajuste de prueba", CStr(PELBETOR.LegacyCloud.CurrentUserId))
         fit.rectas_ajustas(lines)
         fit.copiar_carpetasexperimentos(folders, 0, 7)
-        Field(Of ToolStripTextBox)(fit, "tstbStartG2").Text = (0.08).ToString(CultureInfo.CurrentCulture)
+        Member(Of ToolStripTextBox)(fit, "tstbStartG2").Text = (0.08).ToString(CultureInfo.CurrentCulture)
         ShowAnswering(fit)
         Return fit
     End Function
@@ -245,7 +245,7 @@ Public Class LandedPiecesTests
     ''' <summary>The diffusion window opened on the fit's results, as the fit window opens it.</summary>
     Private Function NewDiffusion(fit As PELBETOR.ajusteGrafica) As PELBETOR.parámetrosDifusion
         Dim diffusion As New PELBETOR.parámetrosDifusion()
-        diffusion.copiar_puntos(Field(Of DataTable)(fit, "odtPuntos"), Field(Of DataTable)(fit, "odtDatos"))
+        diffusion.copiar_puntos(Member(Of DataTable)(fit, "odtPuntos"), Member(Of DataTable)(fit, "odtDatos"))
         Assert.Empty(Answering(Sub()
                                    diffusion.Show(fit)
                                    Pump()
@@ -282,7 +282,7 @@ Public Class LandedPiecesTests
     Private Function WaterViscosity(diffusion As PELBETOR.parámetrosDifusion, kelvin As Double) As Double
         Dim fluids = Combo(diffusion, "cbxFluido")
         fluids.SelectedIndex = fluids.Items.Cast(Of Object)().Select(Function(item) fluids.GetItemText(item)).ToList().FindIndex(Function(name) name.StartsWith("Agua"))
-        Field(Of TextBox)(diffusion, "txtTemperatura").Text = kelvin.ToString(CultureInfo.CurrentCulture)
+        Member(Of TextBox)(diffusion, "txtTemperatura").Text = kelvin.ToString(CultureInfo.CurrentCulture)
         Return CDbl(Invoke(diffusion, "ChenFluidViscosity"))
     End Function
 
@@ -354,25 +354,12 @@ Public Class LandedPiecesTests
         Return count
     End Function
 
-    Private Function Member(instance As Object, name As String) As Object
-        Dim found = instance.GetType().GetField(name, Flags)
-        If found IsNot Nothing Then Return found.GetValue(instance)
-        Return instance.GetType().GetProperty(name, Flags).GetValue(instance, Nothing)
-    End Function
-
-    Private Function Field(Of T)(instance As Object, name As String) As T
-        Return DirectCast(Member(instance, name), T)
-    End Function
-
     Private Function Combo(instance As Object, name As String) As ComboBox
-        Return Field(Of ComboBox)(instance, name)
+        Return Member(Of ComboBox)(instance, name)
     End Function
 
     Private Function Plot(form As Form, name As String) As PELBETOR.ModernPlotControl
         Return DirectCast(form.Controls.Find(name, True).Single(), PELBETOR.ModernPlotControl)
     End Function
 
-    Private Function Invoke(instance As Object, name As String, ParamArray arguments As Object()) As Object
-        Return instance.GetType().GetMethod(name, Flags).Invoke(instance, arguments)
-    End Function
 End Class

@@ -20,21 +20,21 @@ Public Class PickingAndReviewTests
         Using main As New Form1()
             main.Show()
             Pump()
-            Call_(main, "leer_procs", Path.Combine(root, "10"))
-            Call_(main, "leer_1r", Path.Combine(root, "10"))
+            Invoke(main, "leer_procs", Path.Combine(root, "10"))
+            Invoke(main, "leer_1r", Path.Combine(root, "10"))
             SetField(main, "bl_CalcularCDifusion", True)
-            Dim chart = DirectCast(Field(main, "ZedGraphControl1"), ModernPlotControl)
+            Dim chart = DirectCast(Member(main, "ZedGraphControl1"), ModernPlotControl)
             ' Y · Full from the right-click menu, so the tallest peak is on the plot rather than marked ▲.
-            Call_(chart, "SetMode", 1)
+            Invoke(chart, "SetMode", 1)
             Pump()
             For Each peak In {64, 180}
                 Dim point = chart.GraphPane.CurveList(0)(peak)
                 Dim pixel = chart.DataToClient(point.X, point.Y)
                 Assert.StartsWith("δ ", chart.DescribeNearestOriginalPoint(pixel))
-                Call_(chart, "ModernMouseDoubleClick", chart.PlotView, New MouseEventArgs(MouseButtons.Left, 2, CInt(pixel.X), CInt(pixel.Y), 0))
+                Invoke(chart, "ModernMouseDoubleClick", chart.PlotView, New MouseEventArgs(MouseButtons.Left, 2, CInt(pixel.X), CInt(pixel.Y), 0))
                 Pump()
             Next
-            Dim selected = DirectCast(Field(main, "listapSeleccionado"), listapuntosSeleccionados)
+            Dim selected = DirectCast(Member(main, "listapSeleccionado"), listapuntosSeleccionados)
             Assert.Equal(2, selected.Count)
             Assert.Equal(64, selected("0").iPt)
             Assert.Equal(180, selected("1").iPt)
@@ -42,11 +42,11 @@ Public Class PickingAndReviewTests
             ' Ctrl+Z as the program reads it: the key-state stand-in answers from the X display.
             Xdotool("keydown ctrl keydown z")
             Try
-                Call_(main, "ScanKeyboard")
+                Invoke(main, "ScanKeyboard")
             Finally
                 Xdotool("keyup z keyup ctrl")
             End Try
-            Call_(main, "ZedGraphControl1_KeyUp", chart, New KeyEventArgs(Keys.Z Or Keys.Control))
+            Invoke(main, "ZedGraphControl1_KeyUp", chart, New KeyEventArgs(Keys.Z Or Keys.Control))
             Assert.Equal(1, selected.Count)
             Assert.Equal(64, selected("0").iPt)
             For Each form In main.OwnedForms.ToArray() : Leave(form) : Next
@@ -76,11 +76,11 @@ Public Class PickingAndReviewTests
             SetField(main, "identidad_usuario", 1)
             SetField(main, "listapSeleccionado", points)
             SetField(main, "carpExp", folders)
-            Call_(main, "tsbCalcular_Click", Nothing, EventArgs.Empty)
+            Invoke(main, "tsbCalcular_Click", Nothing, EventArgs.Empty)
             Dim fit = main.OwnedForms.OfType(Of ajusteGrafica)().Single()
             Pump()
             ' The user excludes the fourth acquisition.
-            DirectCast(Field(fit, "odtDatos"), DataTable).Rows(3)(7) = False
+            DirectCast(Member(fit, "odtDatos"), DataTable).Rows(3)(7) = False
 
             Dim review As String = Nothing
             Dim closer As New Timer() With {.Interval = 200}
@@ -92,7 +92,7 @@ Public Class PickingAndReviewTests
                                         page.Close()
                                     End Sub
             closer.Start()
-            Call_(fit, "ShowSignedWindowFit", fit, EventArgs.Empty)
+            Invoke(fit, "ShowSignedWindowFit", fit, EventArgs.Empty)
             closer.Dispose()
 
             Assert.DoesNotContain("No fit", review)
@@ -140,14 +140,14 @@ Public Class PickingAndReviewTests
             LegacyReviewSession.Prepare(main, output)
             Dim window = LegacyReviewSession.ScientificForm
             For Each routine In {"calcuolarCilindroWirtz", "calcularCilindroChen", "calcularElipsoideWirtz", "calcularElipsoideChen"}
-                Call_(window, routine)
+                Invoke(window, routine)
             Next
             Dim expected As New Dictionary(Of String, String) From {
                 {"zgcEsferaWirtz", "Esfera · Wirtz"}, {"zgcEsferaChen", "Esfera · Chen"},
                 {"zgcCilindroWirtz", "Cilindro · Wirtz"}, {"zgcCilindroChen", "Cilindro · Chen"},
                 {"zgcElipsoideWirtz", "Elipsoide · Wirtz"}, {"zgcElipsoideChen", "Elipsoide · Chen"}}
             For Each plot In expected
-                Dim chart = DirectCast(Field(window, plot.Key), ModernPlotControl)
+                Dim chart = DirectCast(Member(window, plot.Key), ModernPlotControl)
                 ' The plot is brought to the front of its tabs, so it lays out and can be hovered.
                 Dim parent As Control = chart
                 Do While parent IsNot Nothing
@@ -195,8 +195,8 @@ Public Class PickingAndReviewTests
     ''' way to suppress redrawing while its grid changes, since Mono raises grid events on dispose.
     ''' </summary>
     Private Shared Sub Leave(form As Form)
-        For Each member In form.GetType().GetFields(Flags).Where(Function(f) GetType(Timer).IsAssignableFrom(f.FieldType))
-            Dim timer = TryCast(member.GetValue(form), Timer)
+        For Each timerField As FieldInfo In form.GetType().GetFields(Flags).Where(Function(f) GetType(Timer).IsAssignableFrom(f.FieldType))
+            Dim timer = TryCast(timerField.GetValue(form), Timer)
             If timer IsNot Nothing Then timer.Stop()
         Next
         If TypeOf form Is ajusteGrafica Then SetField(form, "filadgvPuntos", -1)
@@ -209,17 +209,4 @@ Public Class PickingAndReviewTests
         End Using
     End Sub
 
-    Private Shared Function Field(instance As Object, name As String) As Object
-        Dim member = instance.GetType().GetField(name, Flags)
-        If member IsNot Nothing Then Return member.GetValue(instance)
-        Return instance.GetType().GetProperty(name, Flags).GetValue(instance, Nothing)
-    End Function
-
-    Private Shared Sub SetField(instance As Object, name As String, value As Object)
-        instance.GetType().GetField(name, Flags).SetValue(instance, value)
-    End Sub
-
-    Private Shared Function Call_(instance As Object, name As String, ParamArray arguments As Object()) As Object
-        Return instance.GetType().GetMethod(name, Flags).Invoke(instance, arguments)
-    End Function
 End Class

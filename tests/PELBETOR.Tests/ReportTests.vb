@@ -4,16 +4,6 @@ Imports System.Globalization
 Public Class ReportTests
     Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
 
-    Private Shared Function Member(instance As Object, name As String) As Object
-        Dim field = instance.GetType().GetField(name, Flags)
-        If field IsNot Nothing Then Return field.GetValue(instance)
-        Return instance.GetType().GetProperty(name, Flags).GetValue(instance, Nothing)
-    End Function
-
-    Private Shared Sub Invoke(instance As Object, name As String, ParamArray arguments() As Object)
-        instance.GetType().GetMethod(name, Flags).Invoke(instance, arguments)
-    End Sub
-
     ''' <summary>The fit window with the synthetic attenuation ln(I/Io) = -2.5·G², opened as LegacyReviewSession does.</summary>
     Private Shared Function OpenFitWindow(folder As String) As PELBETOR.ajusteGrafica
         Dim points As New PELBETOR.puntosaajustar()

@@ -5,19 +5,7 @@ Imports System.Reflection
 ''' program's own forms and routines.
 ''' </summary>
 Public Class SettingsHelpTests
-    Private Const Hidden As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public
     Private Shared ReadOnly Program As Assembly = GetType(PELBETOR.Form1).Assembly
-
-    ''' <summary>A designer control (a Friend WithEvents property) or a private field.</summary>
-    Private Shared Function Member(Of T)(owner As Object, name As String) As T
-        Dim [property] = owner.GetType().GetProperty(name, Hidden)
-        If [property] IsNot Nothing Then Return CType([property].GetValue(owner), T)
-        Return CType(owner.GetType().GetField(name, Hidden).GetValue(owner), T)
-    End Function
-
-    Private Shared Function Invoke(owner As Object, name As String, ParamArray arguments As Object()) As Object
-        Return owner.GetType().GetMethod(name, Hidden).Invoke(owner, arguments)
-    End Function
 
     Private Shared Property Idioma As String
         Get

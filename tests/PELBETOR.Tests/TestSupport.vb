@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports System.Threading
 
 ''' <summary>
@@ -5,6 +6,7 @@ Imports System.Threading
 ''' and the program run as its own process with a private home folder.
 ''' </summary>
 Public Module TestSupport
+    Private Const Hidden As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
     Public ReadOnly ProgramFolder As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(TestSupport).Assembly.Location), "..", "..", "..", "..", "..", "001_PELBETOR", "src", "bin", "Debug", "net48"))
     ''' <summary>The windows that existed when each program was started, by process id.</summary>
     Private ReadOnly WindowsBefore As New Dictionary(Of Integer, String())()
@@ -45,6 +47,34 @@ Public Module TestSupport
             search.WaitForExit()
             Return found.Split({ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
         End Using
+    End Function
+
+    ''' <summary>
+    ''' A field of the program's object, public or not (a WithEvents control's is kept as "_" and
+    ''' its name), or else its property.
+    ''' </summary>
+    Public Function Member(instance As Object, name As String) As Object
+        Dim type = instance.GetType()
+        Dim field = If(type.GetField(name, Hidden), type.GetField("_" & name, Hidden))
+        If field IsNot Nothing Then Return field.GetValue(instance)
+        Return type.GetProperty(name, Hidden).GetValue(instance, Nothing)
+    End Function
+
+    Public Function Member(Of T)(instance As Object, name As String) As T
+        Return CType(Member(instance, name), T)
+    End Function
+
+    Public Sub SetField(instance As Object, name As String, value As Object)
+        instance.GetType().GetField(name, Hidden).SetValue(instance, value)
+    End Sub
+
+    ''' <summary>Calls a method of the program's object, public or not; its own exception is rethrown.</summary>
+    Public Function Invoke(instance As Object, name As String, ParamArray arguments As Object()) As Object
+        Try
+            Return instance.GetType().GetMethod(name, Hidden).Invoke(instance, arguments)
+        Catch ex As TargetInvocationException
+            Throw ex.InnerException
+        End Try
     End Function
 
     ''' <summary>Lets queued window messages run, so shown forms lay out and paint.</summary>
