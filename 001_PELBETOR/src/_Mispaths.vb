@@ -15,12 +15,7 @@ Public Class _Mispaths
 
         BindingSource1.DataSource = odt
         dgvMisecuencia.DataSource = BindingSource1
-        ' Columns are addressed by position, so the loaded table needs at least four columns: two
-        ' hidden, then folder and date.
-        dgvMisecuencia.Columns(0).Visible = False
-        dgvMisecuencia.Columns(1).Visible = False
-        dgvMisecuencia.Columns(2).HeaderText = "Carpeta de este equipo"
-        dgvMisecuencia.Columns(3).HeaderText = "Fecha"
+        dgvMisecuencia_DataBindingComplete(dgvMisecuencia, Nothing)
 
         ' BindPaths runs again after each insert, and adding a second binding for the same Text
         ' property throws, so the old bindings are removed first.
@@ -34,6 +29,19 @@ Public Class _Mispaths
 
     End Sub
 
+
+    ''' <summary>
+    ''' Mono binds the grid again when its handle is created, once the form is shown, and so
+    ''' rebuilds the columns; they are hidden and named again after every binding.
+    ''' </summary>
+    Private Sub dgvMisecuencia_DataBindingComplete(sender As Object, e As DataGridViewBindingCompleteEventArgs) Handles dgvMisecuencia.DataBindingComplete
+        ' Columns are addressed by position, so the loaded table needs at least four columns: two
+        ' hidden, then folder and date.
+        dgvMisecuencia.Columns(0).Visible = False
+        dgvMisecuencia.Columns(1).Visible = False
+        dgvMisecuencia.Columns(2).HeaderText = "Carpeta de este equipo"
+        dgvMisecuencia.Columns(3).HeaderText = "Fecha"
+    End Sub
 
     Private Sub _Mispaths_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 

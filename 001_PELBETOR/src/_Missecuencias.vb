@@ -36,14 +36,7 @@ Public Class _Missecuencias
             End With
             BindingSource1.DataSource = odt
             dgvMisecuencia.DataSource = BindingSource1
-            ' The grid columns are set by position, while the text boxes bind by column name.
-            ' Changing the column order of misecuencia shifts these headers but not the bindings.
-            dgvMisecuencia.Columns(0).Visible = False
-            dgvMisecuencia.Columns(1).Visible = False
-            dgvMisecuencia.Columns(2).HeaderText = "Nombre"
-            dgvMisecuencia.Columns(3).HeaderText = "Δ"
-            dgvMisecuencia.Columns(4).HeaderText = "δ"
-            dgvMisecuencia.Columns(5).HeaderText = "Fecha"
+            dgvMisecuencia_DataBindingComplete(dgvMisecuencia, Nothing)
             ' This runs again after each add; a second binding of the same Text property throws,
             ' so the old bindings are removed first.
             txtNombre.DataBindings.Clear()
@@ -58,6 +51,21 @@ Public Class _Missecuencias
             MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Mono binds the grid again when its handle is created, once the form is shown, and so
+    ''' rebuilds the columns; they are hidden and named again after every binding.
+    ''' </summary>
+    Private Sub dgvMisecuencia_DataBindingComplete(sender As Object, e As DataGridViewBindingCompleteEventArgs) Handles dgvMisecuencia.DataBindingComplete
+        ' The grid columns are set by position, while the text boxes bind by column name.
+        ' Changing the column order of misecuencia shifts these headers but not the bindings.
+        dgvMisecuencia.Columns(0).Visible = False
+        dgvMisecuencia.Columns(1).Visible = False
+        dgvMisecuencia.Columns(2).HeaderText = "Nombre"
+        dgvMisecuencia.Columns(3).HeaderText = "Δ"
+        dgvMisecuencia.Columns(4).HeaderText = "δ"
+        dgvMisecuencia.Columns(5).HeaderText = "Fecha"
     End Sub
 
     Private Sub _Missecuencias_Load(sender As Object, e As EventArgs) Handles MyBase.Load

@@ -11,7 +11,7 @@ Public Class _Patrones
     ''' <summary>
     ''' The new pattern form is modeless and owned by this window.
     ''' </summary>
-    Private Sub BindingNavigatorAddNewItem_Click(sender As Object, e As EventArgs) Handles BindingNavigatorAddNewItem.Click
+    Private Sub BindingNavigatorAddNewItem_Click(sender As Object, e As EventArgs) Handles BindingNavigatorAddNewItem.Click, ToolStripButton2.Click
         Dim f As New nuevoPatron
         f.StartPosition = FormStartPosition.CenterScreen
         Me.AddOwnedForm(f)

@@ -189,7 +189,7 @@ Public Class _gestionDatos
 
             ' If the panel is empty, the loop never runs and volver keeps its initial True, so the
             ' Count = 0 test is what opens the first screen. Otherwise volver is True only when a
-            ' control's Text matched the node text.
+            ' control's Tag (its caption when it was opened) matched the node text.
             If volver = False OrElse SplitContainer1.Panel2.Controls.Count = 0 Then 'interviene la bandera
                 ' The previous cursor state is restored in Finally, so it comes back even when
                 ' creating the screen throws.
@@ -450,8 +450,8 @@ Public Class _gestionDatos
             x = e.Node.Bounds.Width + Me.Location.X
             y = e.Y + Me.Location.Y + GroupBox2.Location.Y - 73
             For Each c As Control In SplitContainer1.Panel2.Controls
-                ' Function screens are matched by caption just like the other trees, so a function
-                ' with the same caption as a data screen would bring that screen forward.
+                ' Function screens are matched by the Tag that AgregarAlPanel keeps, like the other trees, so
+                ' a function named like a data screen would bring that screen forward.
                 If Equals(c.Tag, nodoSeleccionado.Text) Then
                     volver = True
                     c.BringToFront() 'Tratalo así cuando encontraste la coincidencia

@@ -684,7 +684,7 @@ Partial Public Class parámetrosDifusion
                                 b = Math.Sqrt(1 - Math.Pow(CType(txtQ.Text, Double), 2))
                                 b = b / (Math.Pow(CType(txtQ.Text, Double), 2 / 3) * (Math.Log((1 + Math.Sqrt(1 - Math.Pow(CType(txtQ.Text, Double), 2))) / (CType(txtQ.Text, Double)))))
                                 a = CDbl(Format((CDbl(Format(factorForma / (b * factorC * 3.141592653589793 * nwviscosidad) * Math.Pow(10, 10), "Standard")) / Math.Pow(CType(txtQ.Text, Double), 2 / 3)), "Standard"))
-                                aQ = CDbl(Format(CType(txtQ.Text, Double) * aQ, "Standard"))
+                                aQ = CDbl(Format(CType(txtQ.Text, Double) * a, "Standard"))
                             End If
 
 
@@ -767,9 +767,8 @@ Partial Public Class parámetrosDifusion
                             gfx.DrawString(cadena, tamaño_texto_dato_pequeño, XBrushes.Black, New XRect(inicio_alfinalizar, ypos, 50, 50), XStringFormats.TopLeft)
 
                             longitud_cadena_AscI = cadena.Length - 1
-                            ' The a and b printed on this line are aaxis and caxis, the same
-                            ' numbers as on the Cilindro line.
-                            cadena = aaxis
+                            ' The ellipsoid's own a and b (aQ), as the window shows them.
+                            cadena = a
                             inicio_alfinalizar = inicio_alfinalizar + 10 + 125 * longitud_cadena_AscI / 17
                             gfx.DrawString(cadena, tamaño_texto_dato_pequeño, XBrushes.Black, New XRect(inicio_alfinalizar, ypos, 50, 50), XStringFormats.TopLeft)
 
@@ -779,7 +778,7 @@ Partial Public Class parámetrosDifusion
                             gfx.DrawString(cadena, tamaño_texto_dato_pequeño, XBrushes.Black, New XRect(inicio_alfinalizar, ypos, 50, 50), XStringFormats.TopLeft)
 
                             longitud_cadena_AscI = cadena.Length - 1
-                            cadena = caxis
+                            cadena = aQ
                             inicio_alfinalizar = inicio_alfinalizar + 20 + 125 * longitud_cadena_AscI / 17
                             gfx.DrawString(cadena, tamaño_texto_dato_pequeño, XBrushes.Black, New XRect(inicio_alfinalizar, ypos, 50, 50), XStringFormats.TopLeft)
                         Next

@@ -41,7 +41,7 @@ Namespace Microsoft.Office.Interop.Excel
         Friend ReadOnly Items As New List(Of _Workbook)
 
         Public Function Add(Optional Template As Object = Nothing) As _Workbook
-            Dim libro As New _Workbook With {.Numero = Items.Count + 1}
+            Dim libro As New _Workbook
             Items.Add(libro)
             Return libro
         End Function
@@ -52,7 +52,10 @@ Namespace Microsoft.Office.Interop.Excel
         Public ReadOnly Property Worksheets As New Sheets
         Public Property Saved As Boolean
 
-        ''' <summary>Writes each sheet to TEMP\Excel-Book{n}-Sheet{m}.tsv, one line per row, tab between columns.</summary>
+        ''' <summary>
+        ''' Writes each sheet to TEMP\Excel-Book{n}-Sheet{m}.tsv, one line per row, tab between columns;
+        ''' n is the first number that no earlier workbook has used in the folder.
+        ''' </summary>
         Public Sub PrintPreview(Optional EnableChanges As Object = Nothing)
             Dim carpeta As String = Path.GetTempPath()
             For Each ensamblado In AppDomain.CurrentDomain.GetAssemblies()
@@ -60,6 +63,12 @@ Namespace Microsoft.Office.Interop.Excel
                 If entorno IsNot Nothing Then carpeta = Path.Combine(entorno.GetProperty("DataDirectory").GetValue(Nothing), "TEMP")
             Next
             Directory.CreateDirectory(carpeta)
+            If Numero = 0 Then
+                Numero = 1
+                While Directory.GetFiles(carpeta, "Excel-Book" & Numero & "-Sheet*.tsv").Length > 0
+                    Numero += 1
+                End While
+            End If
             For Each hoja In Worksheets.Items
                 Dim filas = If(hoja.Celdas.Count = 0, 0, hoja.Celdas.Keys.Max(Function(c) c.Item1))
                 Dim columnas = If(hoja.Celdas.Count = 0, 0, hoja.Celdas.Keys.Max(Function(c) c.Item2))

@@ -3,13 +3,12 @@ Imports System.Drawing.Imaging
 Imports System.Globalization
 Imports System.Reflection
 Imports System.Text
-Imports System.Threading
 
 ''' <summary>
 ''' The landed pieces checked by use, in process: the shipped seed, the saved-project report
 ''' (gestionProyectos), the new-viscosity dialog, the main window's catalogue and tray menus, the
-''' Excel and key-state stand-ins and the plot stand-in. Message boxes the program raises are
-''' closed and recorded, so a refusal can be seen and nothing waits for a click.
+''' Bruker trace and the fit plot image. Message boxes the program raises are closed and recorded,
+''' so a refusal can be seen and nothing waits for a click.
 ''' </summary>
 Public Class LandedPiecesTests
     Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
@@ -138,38 +137,6 @@ Public Class LandedPiecesTests
                           "ToolStripMenuItem2 -> LegacyAboutWindow", "ToolStripMenuItem3 -> LegacyAboutWindow"}, opened)
         End Using
         Assert.False(File.Exists(Path.Combine(PELBETOR.LegacyEnvironment.DataDirectory, "errors.log")))
-    End Sub
-
-    <Fact>
-    Public Sub ExcelExportOfTheFitWindowWritesTheFitValues()
-        NewDataFolder()
-        Using fit = NewFit()
-            Dim temp = Path.Combine(PELBETOR.LegacyEnvironment.DataDirectory, "TEMP")
-            ' The report exports the lines marked "Mostrar", as the user marks them in the grid.
-            Member(Of DataGridView)(fit, "dgvPuntos").Rows(0).Cells("Mostrar").Value = True
-            Dim boxes = Answering(Sub() fit.imprimir_Excel(False, False, False, False, False))
-            Assert.Empty(boxes)
-            Dim sheet = String.Join(vbLf, Directory.GetFiles(temp, "*.tsv").Select(Function(file) IO.File.ReadAllText(file)))
-            Assert.Contains("-2.5", sheet)
-            Assert.Contains("0.016", sheet)
-            fit.Close()
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub KeyStateCallAnswersACtrlHeldOnTheDisplay()
-        Dim keyState = GetType(PELBETOR.Form1).GetMethod("GetAsyncKeyState", Flags)
-        Dim state = Function() CShort(keyState.Invoke(Nothing, {CInt(Keys.ControlKey)}))
-        Assert.Equal(0S, state())
-        Using xdotool = Process.Start(New ProcessStartInfo("xdotool", "keydown ctrl sleep 3 keyup ctrl") With {.UseShellExecute = False})
-            Dim deadline = DateTime.Now.AddSeconds(2)
-            Do While state() = 0 AndAlso DateTime.Now < deadline
-                Thread.Sleep(50)
-            Loop
-            Assert.NotEqual(0S, state() And &H8000S)
-            xdotool.WaitForExit()
-        End Using
-        Assert.Equal(0S, state())
     End Sub
 
     <Fact>

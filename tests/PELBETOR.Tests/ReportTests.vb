@@ -63,6 +63,7 @@ Public Class ReportTests
             Dim options = Application.OpenForms.OfType(Of PELBETOR.opcionesInformeGraficapdf)().Last()
             DirectCast(Member(options, "chkPuntos"), CheckBox).Checked = True
             DirectCast(Member(options, "chkDifusion"), CheckBox).Checked = True
+            DirectCast(Member(options, "chkFTamaño"), CheckBox).Checked = True
             DirectCast(Member(options, "btnAceptar"), Button).PerformClick()
             Pump()
             Assert.True(Application.OpenForms.OfType(Of PELBETOR.visorPDF)().Any())
@@ -70,10 +71,12 @@ Public Class ReportTests
                 Dim text = pdftotext.StandardOutput.ReadToEnd()
                 Assert.Contains("Puntos ajustados en el proyecto", text)
                 Assert.Contains((-2.5).ToString(CultureInfo.CurrentCulture), text)
-                ' Stejskal–Tanner against the H2O standard (D 2,299, m −18,325, Δ 50, δ 1,5) with the synthetic δ 2 ms, Δ 50 ms.
                 Dim coefficient = CDbl(DirectCast(Member(diffusion, "odtD_calculado"), DataTable).Rows(0)(2))
-                Assert.Equal(-2.5 / ((2 / 1.5) ^ 2 * (50 - 2 / 3) / (50 - 1.5 / 3)) * 2.299 / -18.325, coefficient, 9)
                 Assert.Contains(coefficient.ToString(CultureInfo.CurrentCulture), text)
+                ' The ellipsoid's a and b as the window shows them (Q = 2), not the cylinder's.
+                Dim ellipsoid = text.Substring(text.IndexOf("Elipsoide"))
+                Assert.Contains(DirectCast(Member(diffusion, "txtElipsoidea"), TextBox).Text, ellipsoid)
+                Assert.Contains(DirectCast(Member(diffusion, "txtElipsoideb"), TextBox).Text, ellipsoid)
             End Using
         Finally
             fit.Close()

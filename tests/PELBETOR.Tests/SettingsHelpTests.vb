@@ -114,20 +114,6 @@ Public Class SettingsHelpTests
     End Sub
 
     <Fact>
-    Public Sub AboutOpensFromTheTrayMenu()
-        NewDataFolder()
-        Using mainForm As New PELBETOR.Form1 With {.ShowInTaskbar = False}
-            mainForm.Show()
-            Pump()
-            Invoke(mainForm, "ToolStripMenuItem2_Click", mainForm, EventArgs.Empty)
-            Pump()
-            Dim about = Application.OpenForms.OfType(Of PELBETOR.LegacyAboutWindow)().Single()
-            Assert.Same(mainForm, about.Owner)
-            about.Close()
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub AccessMigrationWithoutTheDriverFailsAndLeavesNoDatabase()
         Dim folder = Path.Combine(Path.GetTempPath(), "pelbetor-access-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
