@@ -21,6 +21,7 @@ Partial Class gestionProyectos
     Private Sub InitializeComponent()
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
         Me.lblEspectro = New System.Windows.Forms.Label()
+        Me.btnAbrirAnalisis = New System.Windows.Forms.Button()
         Me.zgcEspectro = New ModernPlotControl()
         Me.ArchivedSpectrumNotice = New System.Windows.Forms.Label()
         Me.lblRectas = New System.Windows.Forms.Label()
@@ -45,11 +46,11 @@ Partial Class gestionProyectos
         Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
         Me.TableLayoutPanel1.Controls.Add(Me.lblEspectro, 0, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.btnAbrirAnalisis, 1, 0)
         Me.TableLayoutPanel1.Controls.Add(Me.zgcEspectro, 0, 1)
         Me.TableLayoutPanel1.Controls.Add(Me.lblRectas, 0, 2)
         Me.TableLayoutPanel1.Controls.Add(Me.dgvRectas, 0, 3)
         Me.TableLayoutPanel1.Controls.Add(Me.zgcRectas, 1, 3)
-        Me.TableLayoutPanel1.SetColumnSpan(Me.lblEspectro, 2)
         Me.TableLayoutPanel1.SetColumnSpan(Me.zgcEspectro, 2)
         Me.TableLayoutPanel1.SetColumnSpan(Me.lblRectas, 2)
         Me.TableLayoutPanel1.Dock = System.Windows.Forms.DockStyle.Fill
@@ -60,6 +61,13 @@ Partial Class gestionProyectos
         Me.lblEspectro.AutoSize = True
         Me.lblEspectro.Name = "lblEspectro"
         Me.lblEspectro.Text = "Espectro"
+        '
+        'btnAbrirAnalisis
+        '
+        Me.btnAbrirAnalisis.Anchor = System.Windows.Forms.AnchorStyles.Right
+        Me.btnAbrirAnalisis.AutoSize = True
+        Me.btnAbrirAnalisis.Name = "btnAbrirAnalisis"
+        Me.btnAbrirAnalisis.Text = "Abrir análisis"
         '
         'zgcEspectro
         '
@@ -140,6 +148,7 @@ Partial Class gestionProyectos
 
     Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents lblEspectro As System.Windows.Forms.Label
+    Friend WithEvents btnAbrirAnalisis As System.Windows.Forms.Button
     Friend WithEvents zgcEspectro As ModernPlotControl
     Friend WithEvents ArchivedSpectrumNotice As System.Windows.Forms.Label
     Friend WithEvents lblRectas As System.Windows.Forms.Label

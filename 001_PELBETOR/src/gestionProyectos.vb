@@ -15,6 +15,7 @@ Public Class gestionProyectos
     Private filadgvPuntos As Integer = -1
     Private estadoEspectro As String = "NotArchived", falloEspectro As String = "", estadoRectas As String = "NoneSelected"
     Private senalesInvalidas As Integer() = {}, avisosRectas As String() = {}
+    Private idProyecto As Integer
     ' Colores de la ventana de ajuste (selecciona_color), por el índice guardado en Datos.Color.
     Private Shared ReadOnly Colores As Color() = {Color.Black, Color.DarkBlue, Color.LightBlue, Color.Magenta, Color.Yellow, Color.Green,
         Color.Orange, Color.Purple, Color.Brown, Color.DarkGreen, Color.Gray, Color.RosyBrown, Color.Salmon, Color.CadetBlue, Color.SkyBlue,
@@ -67,6 +68,7 @@ Public Class gestionProyectos
     ''' solo devuelven proyectos de la sesión actual.
     ''' </summary>
     Public Sub datosBusquedaBBDD(identidadUsuario As Integer, nombre As String, odt As DataTable, identificacion As Integer)
+        idProyecto = identificacion
         Try
             Dim proyecto = solicitudesparalagestionDatos.CargarProyecto_where_id_proyecto(identificacion)
             If proyecto.Rows.Count = 0 Then Throw New InvalidOperationException("El proyecto ya no está disponible para esta cuenta.")
@@ -273,15 +275,27 @@ Public Class gestionProyectos
     End Sub
 
     ''' <summary>
+    ''' Reabre las ventanas de ajuste y difusión desde la copia completa del análisis guardada con el
+    ''' proyecto, con la ventana de nivel superior (el gestor que la aloja) como propietaria.
+    ''' </summary>
+    Private Sub btnAbrirAnalisis_Click(sender As Object, e As EventArgs) Handles btnAbrirAnalisis.Click
+        Try
+            AnalysisSnapshotStore.Open(idProyecto, TryCast(TopLevelControl, Form))
+        Catch ex As Exception
+            LegacyEnvironment.ReportError(ex)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Textos en español (1), inglés (2) o alemán (3). Text no se cambia: _gestionDatos encuentra la
     ''' ventana abierta por el nombre del proyecto.
     ''' </summary>
     Sub renombreObjetosIdioma(ByVal Idioma As Integer)
         Dim textos As String()
         Select Case Idioma
-            Case 2 : textos = {"Spectrum", "Attenuation lines", "Show", "Type", "Colour", "Intensity"}
-            Case 3 : textos = {"Spektrum", "Abschwächungsgeraden", "Anzeigen", "Typ", "Farbe", "Stärke"}
-            Case Else : textos = {"Espectro", "Rectas de atenuación", "Mostrar", "Tipo", "Color", "Intensidad"}
+            Case 2 : textos = {"Spectrum", "Attenuation lines", "Show", "Type", "Colour", "Intensity", "Open analysis"}
+            Case 3 : textos = {"Spektrum", "Abschwächungsgeraden", "Anzeigen", "Typ", "Farbe", "Stärke", "Analyse öffnen"}
+            Case Else : textos = {"Espectro", "Rectas de atenuación", "Mostrar", "Tipo", "Color", "Intensidad", "Abrir análisis"}
         End Select
         lblEspectro.Text = textos(0)
         lblRectas.Text = textos(1)
@@ -289,5 +303,6 @@ Public Class gestionProyectos
         Tipo.HeaderText = textos(3)
         ColorRecta.HeaderText = textos(4)
         zgcEspectro.GraphPane.YAxis.Title.Text = textos(5)
+        btnAbrirAnalisis.Text = textos(6)
     End Sub
 End Class

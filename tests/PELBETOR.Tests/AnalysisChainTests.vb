@@ -224,7 +224,7 @@ Public Class AnalysisChainTests
     End Sub
 
     <Fact>
-    Public Sub SaveFromTheDiffusionWindowListsTheProjectInTheCatalogue()
+    Public Sub SaveFromTheDiffusionWindowListsTheProjectAndAbrirAnalisisReopensIt()
         Dim experiment As String = Nothing
         Using main = OpenMain(experiment)
             Dim window = Fit(main)
@@ -235,6 +235,14 @@ Public Class AnalysisChainTests
             Assert.Empty(Boxes(Sub() Invoke(form, "GuardarToolStripButton_Click", form, EventArgs.Empty)))
             Dim project = OpenSavedProject(CInt(Member(window, "id_usuario")), "Difusión sintética")
             Assert.Equal(1, DirectCast(Member(project, "dgvRectas"), DataGridView).Rows.Count)
+            ' "Abrir análisis" rebuilds the fit and diffusion windows, owned by the manager, from the saved copy.
+            Assert.Empty(Boxes(Sub() DirectCast(Member(project, "btnAbrirAnalisis"), Button).PerformClick()))
+            Dim reopened = Application.OpenForms.OfType(Of parámetrosDifusion)().Single(Function(f) f IsNot form)
+            Assert.Same(project.FindForm().TopLevelControl, reopened.Owner.Owner)
+            Assert.Equal(CStr(Member(Of DataTable)(form, "odt_puntos").Rows(0)("Recta")), CStr(Member(Of DataTable)(reopened, "odt_puntos").Rows(0)("Recta")))
+            Assert.Equal(CDbl(Member(Of DataTable)(form, "odtD_calculado").Rows(0)(2)), CDbl(Member(Of DataTable)(reopened, "odtD_calculado").Rows(0)(2)))
+            Assert.Equal(Member(Of TextBox)(form, "txtResfera").Text, Member(Of TextBox)(reopened, "txtResfera").Text)
+            reopened.Owner.Close()
             project.FindForm().Dispose()
             window.Close()
         End Using
