@@ -161,7 +161,7 @@ Partial Public Class parámetrosDifusion
             bl_Calcular_D_todospuntos = True
             ' The fluid and size fields are cleared on every assignment so that values from a
             ' previous nucleus are not kept.
-            cbxFluido.Text = vbNullString
+            VaciarFluido()
             txtViscosidad.Text = vbNullString
             txtResfera.Text = vbNullString
             txtCilindro.Text = vbNullString
@@ -192,7 +192,7 @@ Partial Public Class parámetrosDifusion
             If bl_Calcular_D = True Then
                 bl_Calcular_D_todospuntos = True
             End If
-            cbxFluido.Text = vbNullString
+            VaciarFluido()
             txtViscosidad.Text = vbNullString
             txtResfera.Text = vbNullString
             txtCilindro.Text = vbNullString
@@ -208,6 +208,16 @@ Partial Public Class parámetrosDifusion
 
     End Sub
 
+    ' Empties the fluid box without running its selection handler for the first fluid: under
+    ' Mono, emptying the Text of the bound combo selects its first row, and only a further
+    ' SelectedIndex = -1 leaves the box empty, as Text alone does on Windows.
+    Private Sub VaciarFluido()
+        RemoveHandler cbxFluido.SelectedIndexChanged, AddressOf cbxFluido_SelectedIndexChanged
+        cbxFluido.Text = vbNullString
+        cbxFluido.SelectedIndex = -1
+        AddHandler cbxFluido.SelectedIndexChanged, AddressOf cbxFluido_SelectedIndexChanged
+    End Sub
+
     Private Sub btnEditarM_Click(sender As Object, e As EventArgs) Handles btnEditarM.Click
         'Borro los nucleos
         If chkMismonucleo.Checked = True Then
@@ -217,7 +227,7 @@ Partial Public Class parámetrosDifusion
                     .Item(7) = False
                 End With
             Next
-            cbxFluido.Text = vbNullString
+            VaciarFluido()
             txtViscosidad.Text = vbNullString
             txtResfera.Text = vbNullString
             txtCilindro.Text = vbNullString
@@ -231,7 +241,7 @@ Partial Public Class parámetrosDifusion
                 .Item(3) = ""
                 .Item(7) = False
             End With
-            cbxFluido.Text = vbNullString
+            VaciarFluido()
             txtViscosidad.Text = vbNullString
             txtResfera.Text = vbNullString
             txtCilindro.Text = vbNullString

@@ -153,9 +153,15 @@ Public Class AnalysisChainTests
         DirectCast(Member(form, "txtTemp_muestra"), TextBox).Text = "298,15"
         DirectCast(Member(form, "chkMismonucleo"), CheckBox).Checked = True
         DirectCast(Member(form, "cbxNucleo"), ComboBox).SelectedIndex = 0
+        Dim fluid = DirectCast(Member(form, "cbxFluido"), ComboBox)
+        ' A fluid chosen before Aplicar is cleared by it, without computing water on the way.
         Assert.Empty(Boxes(Sub()
                                Invoke(form, "txtTemp_muestra_Validating", form, New ComponentModel.CancelEventArgs())
+                               fluid.SelectedIndex = 1
                                Invoke(form, "btnAceptarM_Click", form, EventArgs.Empty)
+                           End Sub))
+        Assert.Equal(-1, fluid.SelectedIndex)
+        Assert.Empty(Boxes(Sub()
                                Invoke(form, "Timer1_Tick", form, EventArgs.Empty)
                                DirectCast(Member(form, "cbxFluido"), ComboBox).SelectedIndex = 0
                                Invoke(form, "cbxFluido_SelectedIndexChanged", form, EventArgs.Empty)
