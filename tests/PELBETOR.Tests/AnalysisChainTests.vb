@@ -163,7 +163,7 @@ Public Class AnalysisChainTests
         Assert.Equal(-1, fluid.SelectedIndex)
         Assert.Empty(Boxes(Sub()
                                Invoke(form, "Timer1_Tick", form, EventArgs.Empty)
-                               DirectCast(Member(form, "cbxFluido"), ComboBox).SelectedIndex = 0
+                               fluid.SelectedIndex = 0
                                Invoke(form, "cbxFluido_SelectedIndexChanged", form, EventArgs.Empty)
                                Invoke(form, "Timer2_Tick", form, EventArgs.Empty)
                            End Sub))
