@@ -59,7 +59,7 @@ Partial Public Class parámetrosDifusion
                     tauMayusculaPGSE = (tau - deltasmayuscula / 8) * factorForma
                 ElseIf txtFgradiente.Text = "SMSQ" Then
                     factorForma = 0.81
-                    tauMayusculaPGSE = (tau - ((1484 * Pow(PI, 2) - 207) / (4860 * Pow(PI, 2) * deltasmayuscula))) * factorForma
+                    tauMayusculaPGSE = (tau - ((1484 * Pow(PI, 2) - 207) / (4860 * Pow(PI, 2))) * deltasminuscula) * factorForma
                 End If
 
             ElseIf txtSecuenciaPatron.Text = "STE-BPP" Then
@@ -77,7 +77,7 @@ Partial Public Class parámetrosDifusion
                     tauMayusculaPGSE = (tau - deltasmayuscula * 5 / 16 - Convert.ToDouble(txtDminBPP.Text, CultureInfo.CreateSpecificCulture("es-ES")) / 2) * factorForma
                 ElseIf txtFgradiente.Text = "SMSQ" Then
                     factorForma = 0.81
-                    tauMayusculaPGSE = (tau - ((6344 * Pow(PI, 2) - 207) / (4860 * 4 * Pow(PI, 2) * deltasmayuscula - Convert.ToDouble(txtDminBPP.Text, CultureInfo.CreateSpecificCulture("es-ES")) / 2))) * factorForma
+                    tauMayusculaPGSE = (tau - ((6344 * Pow(PI, 2) - 207) / (4860 * 4 * Pow(PI, 2))) * deltasmayuscula - Convert.ToDouble(txtDminBPP.Text, CultureInfo.CreateSpecificCulture("es-ES")) / 2) * factorForma
 
                 End If
 
@@ -377,7 +377,7 @@ Partial Public Class parámetrosDifusion
                                 Dim Dim_primer_numero() As String = delta1_DSTE(aux_for).Split("D")
                                 If Dim_primer_numero.Length = 1 Then
                                     Dim_primer_numero = delta1_DSTE(aux_for).Split("P")
-                                    delta1_DSTE_numero(aux_for) = Valor_D_numerico(Dim_primer_numero(1)) / 1000
+                                    delta1_DSTE_numero(aux_for) = Valor_P_numerico(Dim_primer_numero(1)) / 1000
                                 Else
                                     delta1_DSTE_numero(aux_for) = Valor_D_numerico(Dim_primer_numero(1)) * 1000
                                 End If
@@ -453,15 +453,14 @@ Partial Public Class parámetrosDifusion
 
                         DeltaM_formagradiente = CDbl(odtPuntosAuxiliarDSTEBBP.Rows(r)(5))
                         DeltaMin_formagradiente = CDbl(odtPuntosAuxiliarDSTEBBP.Rows(r)(4))
+                        delta_entre_gradientes = CDbl(odtPuntosAuxiliarDSTEBBP.Rows(r)(8))
                         If rbSeno.Checked = True Then
-                            ' As in the DSTE sine branch, txtDem.Text here goes through implicit
-                            ' conversion with the current culture.
-                            factorP = Pow((odtPuntosAuxiliarDSTEBBP.Rows(r)(4) * 0.636) / txtDem.Text, 2)
+                            factorP = Pow((odtPuntosAuxiliarDSTEBBP.Rows(r)(4) * 0.636) / Convert.ToDouble(txtDem.Text, CultureInfo.CreateSpecificCulture("es-ES")), 2)
                             For aux_for As Integer = 0 To delta1_DSTE.Length - 1
                                 Dim Dim_primer_numero() As String = delta1_DSTE(aux_for).Split("D")
                                 If Dim_primer_numero.Length = 1 Then
                                     Dim_primer_numero = delta1_DSTE(aux_for).Split("P")
-                                    delta1_DSTE_numero(aux_for) = Valor_D_numerico(Dim_primer_numero(1)) / 1000
+                                    delta1_DSTE_numero(aux_for) = Valor_P_numerico(Dim_primer_numero(1)) / 1000
                                     If delta1_DSTE(aux_for) = DeltaMin_misecuencia Then
                                         delta1_DSTE_numero(aux_for) = delta1_DSTE_numero(aux_for) * 0.636
                                     End If
@@ -472,20 +471,21 @@ Partial Public Class parámetrosDifusion
                                     End If
                                 End If
                             Next
+                            T_DSTE_numero = Valor_D_numerico(16) * 1000
                             If T_DSTE = DeltaMin_misecuencia Then 'Es decir si el un gradiente de lectura ha sido utilizado como elemento del ciclo de espera Tx, su duración no será D/2 sinoo D/2*2*0.636
-                                T_DSTE_numero = Valor_D_numerico(16) * 0.636
+                                T_DSTE_numero = T_DSTE_numero * 0.636
                             End If
 
                             If DeltaMin_misecuencia = "D16" Then
                                 delta_entre_gradientes = delta_entre_gradientes * 0.636
                             End If
                         Else
-                            factorP = Pow(odtPuntosAuxiliarDSTEBBP.Rows(r)(4) / txtDem.Text, 2)
+                            factorP = Pow(odtPuntosAuxiliarDSTEBBP.Rows(r)(4) / Convert.ToDouble(txtDem.Text, CultureInfo.CreateSpecificCulture("es-ES")), 2)
                             For aux_for As Integer = 0 To delta1_DSTE.Length - 1
                                 Dim Dim_primer_numero() As String = delta1_DSTE(aux_for).Split("D")
                                 If Dim_primer_numero.Length = 1 Then
                                     Dim_primer_numero = delta1_DSTE(aux_for).Split("P")
-                                    delta1_DSTE_numero(aux_for) = Valor_D_numerico(Dim_primer_numero(1)) / 1000
+                                    delta1_DSTE_numero(aux_for) = Valor_P_numerico(Dim_primer_numero(1)) / 1000
                                 Else
                                     delta1_DSTE_numero(aux_for) = Valor_D_numerico(Dim_primer_numero(1)) * 1000
                                 End If
@@ -501,9 +501,9 @@ Partial Public Class parámetrosDifusion
                         factorA = T_DSTE_numero + (4 * DeltaMin_formagradiente / 3) + (3 * delta_entre_gradientes / 2)
                         factorA = factorA / DE
 
-                        ' The measured value, cbxD.Text and txtm.Text go through implicit
-                        ' conversion with the current culture, unlike the es-ES parsing elsewhere.
-                        Dim dprom_S As Double = CDbl(odtPuntosAuxiliarDSTEBBP.Rows(r)(1) / (factorQnaturalNucleo * factorP * factorA)) * cbxD.Text / txtm.Text
+                        ' The measured value, cbxD.Text and txtm.Text are parsed with the es-ES
+                        ' culture, as elsewhere.
+                        Dim dprom_S As Double = Convert.ToDouble(odtPuntosAuxiliarDSTEBBP.Rows(r)(1), CultureInfo.CreateSpecificCulture("es-ES")) / (factorQnaturalNucleo * factorP * factorA) * Convert.ToDouble(cbxD.Text, CultureInfo.CreateSpecificCulture("es-ES")) / Convert.ToDouble(txtm.Text, CultureInfo.CreateSpecificCulture("es-ES"))
 
                         Dim nFilaD_DSTE1 As DataRow = odtD_calculado.NewRow
                         nFilaD_DSTE1(0) = odtPuntosAuxiliarDSTEBBP.Rows(r)(0)

@@ -194,6 +194,14 @@ Public Class AnalysisChainTests
             ' The form carries the friction as text with three significant digits, so the radius
             ' it shows can differ from the exact one by about 0,01 Å.
             Assert.Equal(radius, CDbl(DirectCast(Member(form, "txtResfera"), TextBox).Text), 1)
+            ' SMSQ in both the standard and the sample: Δ is shortened by (1484π²−207)/(4860π²)·δ ≈ 0,301·δ in both.
+            DirectCast(Member(form, "txtFgradiente"), TextBox).Text = "SMSQ"
+            DirectCast(Member(form, "rb_smsq"), RadioButton).Checked = True
+            SetField(form, "bl_Calcular_D", True)
+            Invoke(form, "Timer1_Tick", form, EventArgs.Empty)
+            Dim shortening = (1484 * Math.PI ^ 2 - 207) / (4860 * Math.PI ^ 2)
+            Dim smsq = slope / ((small / 1.5) ^ 2 * (large - shortening * small) / (50 - shortening * 1.5)) * 2.299 / -18.325
+            Assert.Equal(smsq, CDbl(DirectCast(Member(form, "odtD_calculado"), DataTable).Rows(0)(2)), 9)
             window.Close()
         End Using
     End Sub
