@@ -189,8 +189,8 @@ Public Module AccessToSqliteMigrator
             text = text.Substring(1, text.Length - 2).Trim()
         Loop
         If String.Equals(text, "Null", StringComparison.OrdinalIgnoreCase) Then Return "NULL"
-        If String.Equals(text, "Now()", StringComparison.OrdinalIgnoreCase) Then Return "CURRENT_TIMESTAMP"
-        If String.Equals(text, "Date()", StringComparison.OrdinalIgnoreCase) Then Return "CURRENT_DATE"
+        If String.Equals(text, "Now()", StringComparison.OrdinalIgnoreCase) Then Return "(datetime('now','localtime'))"
+        If String.Equals(text, "Date()", StringComparison.OrdinalIgnoreCase) Then Return "(date('now','localtime'))"
         If String.Equals(text, "Yes", StringComparison.OrdinalIgnoreCase) OrElse String.Equals(text, "True", StringComparison.OrdinalIgnoreCase) Then Return "1"
         If String.Equals(text, "No", StringComparison.OrdinalIgnoreCase) OrElse String.Equals(text, "False", StringComparison.OrdinalIgnoreCase) Then Return "0"
         If text.Length >= 2 AndAlso ((text(0) = """"c AndAlso text(text.Length - 1) = """"c) OrElse (text(0) = "'"c AndAlso text(text.Length - 1) = "'"c)) Then
