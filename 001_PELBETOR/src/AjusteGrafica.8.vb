@@ -51,8 +51,8 @@ Partial Public Class ajusteGrafica
                 pdf.Info.Title = "Vortrag: Grafik " + Now.ToShortDateString
                 pdf.Info.Author = "PelbeTor"
             End If
-            ' Any drawing error ends the page content early, but the document is still saved and
-            ' shown with the pages drawn so far.
+            ' Any drawing error ends the page content early and is passed on to the outer handler,
+            ' so the document is neither saved nor shown.
             Try
 
                 Dim gfx As XGraphics = XGraphics.FromPdfPage(pdf.AddPage())
@@ -253,7 +253,7 @@ Partial Public Class ajusteGrafica
                 Next
 
             Catch ex As Exception
-
+                Throw
             End Try
             '##################
 
