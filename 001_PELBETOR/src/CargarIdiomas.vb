@@ -156,19 +156,22 @@ Public Class CargarIdiomas
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+        Finally
+            If oConexionoledb IsNot Nothing Then oConexionoledb.Close()
         End Try
 
     End Sub
 
     ''' <summary>
     ''' Appends three lengua rows for every row of every loaded sheet. Example: a sheet with 5 rows
-    ''' adds 15 rows, 5 for each of languages 1, 2 and 3. There is no Try here, so an exception
+    ''' adds 15 rows, 5 for each of languages 1, 2 and 3. There is no Catch here, so an exception
     ''' escapes the handler. Rows already sent by earlier Update calls stay in the database.
     ''' </summary>
     Private Sub btnGuardar_Click(sender As Object, e As EventArgs) Handles btnGuardar.Click
         System.Configuration.ConfigurationManager.ConnectionStrings.GetEnumerator()
         Dim sConexionMSSQL As String = LegacySqlite.ConnectionString(LegacyEnvironment.DatabasePath, False, True)
         oConexionMSSQL = New SQLiteConnection(sConexionMSSQL)
+        Try
         odaMSSQL = New SQLiteDataAdapter(sqlquery1, oConexionMSSQL)
         ' Must exist before the first Update, which uses the INSERT it generates.
         odcbMSSQL = New SQLiteCommandBuilder(odaMSSQL)
@@ -900,7 +903,9 @@ Public Class CargarIdiomas
                 Next
             End If
         Next
-        ' Reached only when every Update succeeded; an exception above skips this Close.
-        oConexionMSSQL.Close()
+        ' Reached both when every Update succeeded and when an exception above escapes.
+        Finally
+            oConexionMSSQL.Close()
+        End Try
     End Sub
 End Class
