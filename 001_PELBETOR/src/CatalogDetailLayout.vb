@@ -391,8 +391,13 @@ Friend Module CatalogDetailLayout
             frame.Controls.Add(footer, 0, 3)
 
             ' The reused controls already sit inside the new frame by this point. Clearing removes
-            ' only what was left behind in the original layout.
+            ' only what was left behind in the original layout, and those controls are then disposed.
+            Dim leftovers = New Control(window.Controls.Count - 1) {}
+            window.Controls.CopyTo(leftovers, 0)
             window.Controls.Clear()
+            For Each leftover In leftovers
+                leftover.Dispose()
+            Next
             window.Controls.Add(frame)
             ' Escape triggers the Volver button and closes the form.
             window.CancelButton = closeButton
