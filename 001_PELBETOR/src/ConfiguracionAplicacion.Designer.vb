@@ -535,7 +535,7 @@ Partial Class ConfiguracionAplicacion
         '
         Me.txtBBDD.Location = New System.Drawing.Point(103, 93)
         Me.txtBBDD.Name = "txtBBDD"
-        Me.txtBBDD.PasswordChar = Global.Microsoft.VisualBasic.ChrW(35)
+        Me.txtBBDD.PasswordChar = Global.Microsoft.VisualBasic.ChrW(0)
         Me.txtBBDD.Size = New System.Drawing.Size(204, 23)
         Me.txtBBDD.TabIndex = 8
         Me.txtBBDD.Text = "bd_demo"
