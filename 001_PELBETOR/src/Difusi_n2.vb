@@ -176,11 +176,14 @@ Partial Public Class parámetrosDifusion
 
             'abrimos la conexión y rellenamos el DataTable
             oConexion.Open()
-            oda_Patrones.Fill(odt_Patrones)
-            oda_Misecuencia.Fill(odt_secuencia)
-            oda_Nucleos.Fill(odt_Nucleo)
-            oda_Viscosidad.Fill(odt_Viscosidad)
-            oConexion.Close()
+            Try
+                oda_Patrones.Fill(odt_Patrones)
+                oda_Misecuencia.Fill(odt_secuencia)
+                oda_Nucleos.Fill(odt_Nucleo)
+                oda_Viscosidad.Fill(odt_Viscosidad)
+            Finally
+                oConexion.Close()
+            End Try
 
             ' This throws when there is no stored standard. The Catch then shows the message (the
             ' English one asks the user to add standards) and closes the form.
