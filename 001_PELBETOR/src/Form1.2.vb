@@ -124,7 +124,7 @@ Partial Public Class Form1
             ElseIf txt.Contains(off_set_st) Then
                 off_set = Val(txt.Substring(10))
             ElseIf txt.Contains(NC_proc) Then
-                NCPROC = Val(txt.Substring(10))
+                NCPROC = Val(txt.Substring(11))
             End If
         Next
 
@@ -414,12 +414,11 @@ Partial Public Class Form1
                     LoadTree(fbd_ne.SelectedPath, st)
 
                     Dim Tn As TreeNode
-                    ' Nodes(0) is the first root in the tree, so experimentoactual and
-                    ' keyItemexperimento describe the first experiment loaded, not necessarily
-                    ' this one.
-                    Tn = Me.TreeView1.Nodes(0)
+                    ' The last root in the tree is the experiment just loaded, so
+                    ' experimentoactual and keyItemexperimento describe this one.
+                    Tn = Me.TreeView1.Nodes(Me.TreeView1.Nodes.Count - 1)
                     ReDim keyItemexperimento(Tn.Nodes.Count - 1)
-                    Me.experimentoactual = 0
+                    Me.experimentoactual = Tn.Index
 
                     For i = 0 To Tn.Nodes.Count - 1
                         keyItemexperimento(i) = Tn.Nodes(i).Text
@@ -581,9 +580,9 @@ Partial Public Class Form1
                     LoadTree(fbd.SelectedPath, st)
 
                     Dim Tn As TreeNode
-                    Tn = Me.TreeView1.Nodes(0)
+                    Tn = Me.TreeView1.Nodes(Me.TreeView1.Nodes.Count - 1)
                     ReDim keyItemexperimento(Tn.Nodes.Count - 1)
-                    Me.experimentoactual = 0
+                    Me.experimentoactual = Tn.Index
 
                     For i = 0 To Tn.Nodes.Count - 1
                         keyItemexperimento(i) = Tn.Nodes(i).Text
@@ -675,9 +674,15 @@ Partial Public Class Form1
     Private Sub Form1_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
         ' The buffer is rebuilt at the PictureBox size on every resize. Bitmap throws
         ' ArgumentException for a zero width or height.
-        rtBufferImagen = New Bitmap(PictureBox1.Width, PictureBox1.Height, PictureBox1.CreateGraphics)
+        Dim imagenAnterior As IDisposable = rtBufferImagen
+        Dim graficoAnterior As IDisposable = rtBufferGrafico
+        Using g As Graphics = PictureBox1.CreateGraphics
+            rtBufferImagen = New Bitmap(PictureBox1.Width, PictureBox1.Height, g)
+        End Using
         ' Creamos el buffer grafico
         rtBufferGrafico = Graphics.FromImage(rtBufferImagen)
+        If Not graficoAnterior Is Nothing Then graficoAnterior.Dispose()
+        If Not imagenAnterior Is Nothing Then imagenAnterior.Dispose()
         ' Borramos el picturebox.
         PictureBox1.Invalidate()
     End Sub
