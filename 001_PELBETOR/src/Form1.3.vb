@@ -78,7 +78,7 @@ Partial Public Class Form1
         Try
             Dim d1 As Double
             ' Touching the first point before anything else means that, when this read throws, the
-            ' empty Catch runs before the curve list is cleared. The previous plot then stays on
+            ' Catch runs before the curve list is cleared. The previous plot then stays on
             ' screen.
             d1 = g_XY(0).X
 
@@ -123,6 +123,8 @@ Partial Public Class Form1
             ZedGraphControl1.Refresh()
 
         Catch ex As Exception
+            ' With no spectrum loaded yet, the first read above throws and nothing is reported.
+            If g_XY.Count <> 0 Then MessageBox.Show(ex.Message, "Information", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
@@ -606,7 +608,6 @@ Partial Public Class Form1
                                     nyrefsignal(k2) = ii / (2 ^ -NCPROC)
                                     k2 += 1
                                 End While
-                                numero_puntos = k2 - 1
 
                                 'cambiado, ahora el punto seleccionado no proceda de ninguna
                                 'de las carpetas sino que sea el punto 3 es decir:ppseleccionado
