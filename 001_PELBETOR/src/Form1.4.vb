@@ -263,7 +263,7 @@ Partial Public Class Form1
                 formularioGestionDatos.Show()
                 formularioGestionDatos.Visible = True
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Using
     End Sub
