@@ -73,6 +73,7 @@ Friend Module AppliedFormula
         ' 0.5, drawn at 400x70 and centred.
         Dim size = formula.Measure(graphics, 42.0F)
         Dim scale = Math.Min((bounds.Width - 20) / size.Width, (bounds.Height - 12) / size.Height)
+        If scale <= 0 Then Return
         ' Saving and restoring puts the caller's transform back even if drawing throws.
         Dim previous = graphics.Save()
         Try
