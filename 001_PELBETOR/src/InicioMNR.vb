@@ -4,7 +4,7 @@ Imports System.Drawing.Imaging
 
 Public Class InicioMNR
 
-    Private Declare Function IsNetworkAlive Lib "SENSAPI.DLL" (ByRef lpdwFlags As Long) As Long
+    Private Declare Function IsNetworkAlive Lib "SENSAPI.DLL" (ByRef lpdwFlags As Integer) As Integer
     Private Const NETWORK_ALIVE_AOL = &H4
     Private Const NETWORK_ALIVE_LAN = &H1
     Private Const NETWORK_ALIVE_WAN = &H2
@@ -128,7 +128,9 @@ Public Class InicioMNR
 
             gFondo = My.Resources.PresentacionPelbeTor
             ' Sized to the image rather than the PictureBox; Paint does the scaling.
-            rtBufferImagen = New Bitmap(gFondo.Width, gFondo.Height, PictureBox1.CreateGraphics()) ' Crea el BUFFER de gráficos
+            Using gPictureBox As Graphics = PictureBox1.CreateGraphics()
+                rtBufferImagen = New Bitmap(gFondo.Width, gFondo.Height, gPictureBox) ' Crea el BUFFER de gráficos
+            End Using
 
             rtBufferGrafico = Graphics.FromImage(rtBufferImagen)  ' Obtiene 
             ' un objeto para dibujar con él en el buffer
@@ -291,7 +293,7 @@ Public Class InicioMNR
 
 
                 Call WaitSeconds(1)
-                Dim flags As Long
+                Dim flags As Integer
                 Dim ret As Long
                 ret = IsNetworkAlive(flags)
 
@@ -327,6 +329,7 @@ Public Class InicioMNR
                 Catch ex As Exception
                     If MessageBox.Show("Not connect to socket 3306 " + ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information) <> DialogResult.None Then
                         MessageBox.Show(ex.Message)
+                        Me.Close()
 
                     Else
                         Me.Close()
