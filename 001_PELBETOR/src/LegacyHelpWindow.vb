@@ -648,7 +648,7 @@ Public Class LegacyHelpWindow
                                 "Ayuda de PelbeTor", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Catch ex As Exception
                 MessageBox.Show(Me, "No se ha podido guardar la guía. Comprueba la carpeta de destino.",
-                                "Ayuda de PelbeTor", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                "Ayuda de PelbeTor", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Using
     End Sub
