@@ -41,7 +41,7 @@ Public Module LegacySqlite
 
     Public Function UserTables(connection As SQLiteConnection) As DataTable
         Dim tables As New DataTable("Tables")
-        Using command As New SQLiteCommand("SELECT name AS TABLE_NAME, 'TABLE' AS TABLE_TYPE FROM sqlite_master WHERE type='table' AND name NOT LIKE 'sqlite_%' AND name NOT LIKE '__legacy_%' ORDER BY name COLLATE NOCASE", connection)
+        Using command As New SQLiteCommand("SELECT name AS TABLE_NAME, 'TABLE' AS TABLE_TYPE FROM sqlite_master WHERE type='table' AND name NOT LIKE 'sqlite_%' AND name NOT GLOB '__legacy_*' ORDER BY name COLLATE NOCASE", connection)
             Using adapter As New SQLiteDataAdapter(command)
                 adapter.Fill(tables)
             End Using
