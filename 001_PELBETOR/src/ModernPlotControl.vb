@@ -35,6 +35,10 @@ Partial Public Class ModernPlotControl
     Private focusMode As Integer = 0
     Private manualLow As Double = -1, manualHigh As Double = 1
     Private scaleMenu As ContextMenuStrip
+    ' Punto de pulsación derecha y si hubo arrastre (desplazamiento) desde entonces.
+    ' Right-button press point and whether a pan drag followed it.
+    Private rightDownAt As Point
+    Private rightPanned As Boolean
     Private appliedScale As PelbeTor.Focus.AcquiredReview.View
     Private scaleFingerprint As Long
     ' El botón marca cambio de modo/escala; el acople reevalúa. Evita el autoescalado.
@@ -105,6 +109,10 @@ Partial Public Class ModernPlotControl
             scaleMenu.Items.Add("Y · Auto (±0.10 ppm)", Nothing, Sub() SetMode(0))
             scaleMenu.Items.Add("Y · Completa / Full", Nothing, Sub() SetMode(1))
             scaleMenu.Items.Add("Y · Manual…", Nothing, Sub() SetMode(2))
+            AddHandler scaleMenu.Opening, Sub(s, e)
+                                              e.Cancel = rightPanned
+                                              rightPanned = False
+                                          End Sub
             modernView.ContextMenuStrip = scaleMenu
         End If
         ' The scale is recomputed only when there is none yet, a mode change is pending, or the
@@ -169,6 +177,12 @@ Partial Public Class ModernPlotControl
         modernView.Controller = controller
         Controls.Add(modernView)
         modernView.BringToFront()
+        AddHandler modernView.MouseDown, Sub(s, e)
+                                             If e.Button = MouseButtons.Right Then
+                                                 rightDownAt = e.Location
+                                                 rightPanned = False
+                                             End If
+                                         End Sub
         AddHandler modernView.MouseMove, AddressOf ModernMouseMove
         AddHandler modernView.MouseEnter, AddressOf ModernMouseEnter
         AddHandler modernView.MouseLeave, AddressOf ModernMouseLeave
@@ -667,6 +681,9 @@ Partial Public Class ModernPlotControl
     Private Sub ModernMouseMove(sender As Object, e As MouseEventArgs)
         ' Hover is skipped while a button is held, so panning and rectangle zoom stay free of
         ' tooltip work.
+        If (e.Button And MouseButtons.Right) <> MouseButtons.None AndAlso
+           (Math.Abs(e.X - rightDownAt.X) > SystemInformation.DragSize.Width OrElse
+            Math.Abs(e.Y - rightDownAt.Y) > SystemInformation.DragSize.Height) Then rightPanned = True
         If e.Button <> MouseButtons.None Then Return
 
         UpdateInspectionCursor(New Point(e.X, e.Y), Control.ModifierKeys)
