@@ -552,6 +552,21 @@ Friend Module SavedAnalysisSnapshot
                         If TypeOf currentControl Is DataGridView Then
                             Dim grid As DataGridView = CType(currentControl, DataGridView)
 
+                            ' The bound position is moved to a row that stays visible, the saved
+                            ' current row if visible, else the first visible row, since the grid
+                            ' will not hide the row at the currency manager's position.
+                            Dim visibleRows() As Integer = Data.Elements("rowState").Where(
+                                Function(state) CBool(state.Attribute("visible"))).Select(
+                                Function(state) CInt(state.Attribute("index"))).ToArray()
+                            Dim savedRow As Integer = If(Data.Attribute("row") Is Nothing, -1, CInt(Data.Attribute("row")))
+                            Dim position As Integer = If(visibleRows.Contains(savedRow), savedRow,
+                                If(visibleRows.Length = 0, -1, visibleRows(0)))
+                            If grid.DataSource IsNot Nothing AndAlso position >= 0 Then
+                                Dim manager As CurrencyManager = TryCast(grid.BindingContext(
+                                    grid.DataSource, grid.DataMember), CurrencyManager)
+                                If manager IsNot Nothing AndAlso position < manager.Count Then manager.Position = position
+                            End If
+
                             ' The current cell is cleared before row visibility changes, because
                             ' the grid will not hide the row holding the current cell.
                             grid.CurrentCell = Nothing
