@@ -17,6 +17,9 @@ Friend Module SavedReportNumberChecks
     Friend Sub Run(checks As List(Of String))
         ' Each culture is set on both the thread and its UI, so parsing and display are tested
         ' under that culture.
+        Dim originalCulture = Threading.Thread.CurrentThread.CurrentCulture,
+            originalUICulture = Threading.Thread.CurrentThread.CurrentUICulture
+        Try
         For Each cultureName In {"es-ES", "en-US", "de-DE"}
             Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo(cultureName)
             Threading.Thread.CurrentThread.CurrentUICulture = New CultureInfo(cultureName)
@@ -56,6 +59,10 @@ Friend Module SavedReportNumberChecks
                 CheckRenderedReport(cultureName, displayCulture, checks)
             Next
         Next
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = originalCulture
+            Threading.Thread.CurrentThread.CurrentUICulture = originalUICulture
+        End Try
     End Sub
 
     ''' <summary>
