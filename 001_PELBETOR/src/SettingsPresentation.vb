@@ -37,8 +37,8 @@ Module SettingsPresentation
                                      Math.Min(800, visibleArea.Height - 72))
         ' The frame difference Width − ClientSize is added because MinimumSize applies to the
         ' outer window, not the client area.
-        window.MinimumSize = New Size(1000 + window.Width - window.ClientSize.Width,
-                                      740 + window.Height - window.ClientSize.Height)
+        window.MinimumSize = New Size(Math.Min(1000, window.ClientSize.Width) + window.Width - window.ClientSize.Width,
+                                      Math.Min(740, window.ClientSize.Height) + window.Height - window.ClientSize.Height)
         window.AcceptButton = window.btncaAceptar
         window.CancelButton = window.btncaVolver
         ' Going back is allowed even while a field fails validation.
