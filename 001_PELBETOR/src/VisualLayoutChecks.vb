@@ -423,6 +423,8 @@ Public Module VisualLayoutChecks
         IO.Directory.CreateDirectory(outputDir)
         Dim originalFitSize = fit.Size
         Dim originalScientificSize = scientific.Size
+        Dim originalFitWindowState = fit.WindowState
+        Dim originalScientificWindowState = scientific.WindowState
         Dim originalScientificTab = scientific.ScientificWorkspaceTabs.SelectedIndex
         Dim coefficients = DirectCast(Member(fit, "odtPuntos"), DataTable)
         Dim observations = DirectCast(Member(fit, "odtDatos"), DataTable)
@@ -515,9 +517,11 @@ Public Module VisualLayoutChecks
             Capture(scientific, IO.Path.Combine(outputDir, "layout-failure.png"))
             Throw
         Finally
-            ' Sizes and the selected tab are restored whether the checks pass or throw.
+            ' Sizes, window states and the selected tab are restored whether the checks pass or throw.
             fit.Size = originalFitSize
             scientific.Size = originalScientificSize
+            fit.WindowState = originalFitWindowState
+            scientific.WindowState = originalScientificWindowState
             scientific.SelectScientificWorkspace(originalScientificTab)
         End Try
     End Function
