@@ -48,6 +48,7 @@ Public Class _Missecuencias
 
         Catch ex As Exception
             ' On any failure the message is shown and the grid stays unbound.
+            conn.Close()
             MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
@@ -84,6 +85,7 @@ Public Class _Missecuencias
                 ' Edits and navigator deletions change only odt until this Update writes them to
                 ' the database.
                 ' An edit typed into a record box stays pending in its row until EndEdit.
+                Me.ValidateChildren()
                 BindingSource1.EndEdit()
                 oda.Update(odt)
                 .Close()
@@ -91,6 +93,7 @@ Public Class _Missecuencias
 
 
         Catch ex As Exception
+            If conn IsNot Nothing Then conn.Close()
             MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub

@@ -153,6 +153,11 @@ Public Class CatalogueTests
             Find(Of TextBox)(editor, "txtFecha").Focus() : Pump()
             Click(editor, "ToolStripButton1")
             Assert.Equal("RENOMBRADA", Scalar("select Nombredelasecuencia from misecuencia where id_usuario = 1"))
+            ' Typed into the record box and saved at once, without leaving it.
+            Find(Of TextBox)(editor, "txtNombre").Focus() : Pump()
+            Find(Of TextBox)(editor, "txtNombre").Text = "OTRA"
+            Click(editor, "ToolStripButton1")
+            Assert.Equal("OTRA", Scalar("select Nombredelasecuencia from misecuencia where id_usuario = 1"))
 
             Click(editor, "BindingNavigatorDeleteItem")
             Click(editor, "ToolStripButton1")
