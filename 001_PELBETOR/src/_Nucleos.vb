@@ -49,7 +49,7 @@ Public Class _Nucleos
             txtCGiro.DataBindings.Add(bind2)
 
         Catch ex As Exception
-
+            conn.Close()
             MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
@@ -67,9 +67,11 @@ Public Class _Nucleos
 
         ' Columns exist only once Cargar_Nucleos sets the data source; these indexes follow the
         ' table's column order because the query is Select *.
-        dgvNucleos.Columns(0).Visible = False
-        dgvNucleos.Columns(1).HeaderText = "Name"
-        dgvNucleos.Columns(2).HeaderText = "Giromagnetic constant"
+        If dgvNucleos.Columns.Count > 2 Then
+            dgvNucleos.Columns(0).Visible = False
+            dgvNucleos.Columns(1).HeaderText = "Name"
+            dgvNucleos.Columns(2).HeaderText = "Giromagnetic constant"
+        End If
 
 
     End Sub
@@ -84,13 +86,14 @@ Public Class _Nucleos
                 ' Writes only rows added, changed or deleted since the fill; edits stay pending in
                 ' odt until this button is pressed.
                 ' An edit typed into a record box stays pending in its row until EndEdit.
+                Me.ValidateChildren()
                 BindingSource1.EndEdit()
                 oda.Update(odt)
                 .Close()
             End With
 
         Catch ex As Exception
-
+            conn.Close()
             MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
