@@ -60,12 +60,17 @@ Public Class _Patrones
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Finally
+            conn.Close()
         End Try
     End Sub
 
     Private Sub _Patrones_Load(sender As Object, e As EventArgs) Handles Me.Load
         Me.BringToFront()
         cargarPatrones()
+        If dgvPatrones.DataSource Is Nothing Then
+            Return
+        End If
 
         ' Indexes follow the column order that Select * returns from Patrones, so the table needs
         ' at least 15 columns. They also assume cargarPatrones filled the grid.
@@ -97,12 +102,14 @@ Public Class _Patrones
                 ' commands. It reuses the connection and adapter from the last cargarPatrones
                 ' call.
                 ' An edit typed into a record box stays pending in its row until EndEdit.
+                Me.ValidateChildren()
                 BindingSource1.EndEdit()
                 oda.Update(odt)
                 .Close()
             End With
 
         Catch ex As Exception
+            conn.Close()
             MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
