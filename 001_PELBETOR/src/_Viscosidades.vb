@@ -50,6 +50,7 @@ Public Class _Viscosidades
             Dim obind2 = New Binding("Text", BindingSource1, "Tipo_ecuacion", True)
             txtTEcuacion.DataBindings.Add(obind2)
         Catch ex As Exception
+            conn.Close()
             MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
@@ -58,6 +59,7 @@ Public Class _Viscosidades
         Me.BringToFront()
 
         Call cargar_viscosidades()
+        If dgvViscosidades.Columns.Count < 10 Then Exit Sub
 
         ' Indices follow the column order of Viscosidad from Select *. The load must have
         ' succeeded and produced at least ten columns, or these lookups throw.
@@ -86,11 +88,13 @@ Public Class _Viscosidades
                 ' Writes every row added, changed or deleted in odt since the load, including rows
                 ' removed with the navigator's delete button. Nothing is saved until this runs.
                 ' An edit typed into a record box stays pending in its row until EndEdit.
+                Me.ValidateChildren()
                 BindingSource1.EndEdit()
                 oda.Update(odt)
                 .Close()
             End With
         Catch ex As Exception
+            conn.Close()
             MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
@@ -101,13 +105,14 @@ Public Class _Viscosidades
 
     Private Sub txtTEcuacion_TextChanged(sender As Object, e As EventArgs) Handles txtTEcuacion.TextChanged
         ' Empty text, as when no row is current, leaves the images as they were.
-        If txtTEcuacion.Text <> vbNullString Then
+        Dim tipo As Double
+        If txtTEcuacion.Text <> vbNullString AndAlso Double.TryParse(txtTEcuacion.Text, tipo) Then
             ' 0 shows pcbE1 and 1 shows pcbE2; any other number, such as 2 or -1, shows pcbE3.
-            If CDbl(txtTEcuacion.Text) = 0 Then
+            If tipo = 0 Then
                 pcbE1.Visible = True
                 pcbE2.Visible = False
                 pcbE3.Visible = False
-            ElseIf CDbl(txtTEcuacion.Text) = 1 Then
+            ElseIf tipo = 1 Then
                 pcbE2.Visible = True
                 pcbE1.Visible = False
                 pcbE3.Visible = False
