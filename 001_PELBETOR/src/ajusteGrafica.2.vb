@@ -26,7 +26,7 @@ Partial Public Class ajusteGrafica
 
                             teclapulsada = True
                         Else
-                            If GetAsyncKeyState(&H20000) <> 0 Then
+                            If GetAsyncKeyState(CInt(Keys.ControlKey)) <> 0 Then
                                 teclapulsada = True
                             End If
 
