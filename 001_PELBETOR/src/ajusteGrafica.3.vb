@@ -505,7 +505,7 @@ Partial Public Class ajusteGrafica
         ' When not initialised, nothing is recalculated, but the two side grids are still rebound.
         If inicializado Then
 
-            Dim indexrecta As Double
+            Dim indexrecta As Double = Double.NaN
             Dim selected = 0
             Dim selectedIndex = -1
 
@@ -546,12 +546,11 @@ Partial Public Class ajusteGrafica
                 ' Only rows whose column 7 flag is True enter the sums. Clearing that flag in the
                 ' grid drops a point from the fit. The initial fit in calcular_pendiente ignores
                 ' the flag.
+                ' indexrecta takes the culture time (column 8) of the first row of the line,
+                ' included or not, as calcular_pendiente labels a line with the first point's x.
+                If puntogen.Item(0) = selectedIndex AndAlso Double.IsNaN(indexrecta) Then indexrecta = CType(puntogen.Item(8), Double)
                 If puntogen.Item(7) = True Then
                     If puntogen.Item(0) = selectedIndex Then
-                        ' indexrecta ends as the culture time (column 8) of the last included
-                        ' point. calcular_pendiente labels a line with the first point's x, so the
-                        ' number in the label can change after a recalculation.
-                        indexrecta = CType(puntogen.Item(8), Double)
                         sumatorio_x += puntogen.Item(1)
                         sumatorio_y += puntogen.Item(4)
                         sumatorio_xx += puntogen.Item(4) * puntogen.Item(4)
