@@ -122,9 +122,9 @@ Partial Public Class ajusteGrafica
                     Dim double_pendiente As Double = CDbl(Me.odtPuntos.Rows(i).Item(1))
                     Dim double_ordenada As Double = CDbl(Me.odtPuntos.Rows(i).Item(2))
                     For j As Integer = 0 To Me.odtDatos.Rows.Count - 1
-                        ' Unlike the single-fit branches, this one does not test column 7, so
-                        ' every point of the signal is drawn and fitted, selected or not.
-                        If Me.odtDatos.Rows(j).Item(0) = i Then
+                        ' Like the single-fit branches, this one tests column 7, so only the
+                        ' selected points of the signal are drawn and fitted.
+                        If Me.odtDatos.Rows(j).Item(0) = i And Me.odtDatos.Rows(j).Item(7) = True Then
                             pl_puntosPrevios.Add(Me.odtDatos.Rows(j).Item(1),
                                                          Me.odtDatos.Rows(j).Item(1) * double_pendiente + double_ordenada)
                             pl_exp.Add(Me.odtDatos.Rows(j).Item(1),
@@ -139,7 +139,7 @@ Partial Public Class ajusteGrafica
                     Dim puntos2 As New PointPairList
 
                     For k As Integer = 0 To Me.odtDatos.Rows.Count - 1
-                        If Me.odtDatos.Rows(k).Item(0) = i Then
+                        If Me.odtDatos.Rows(k).Item(0) = i And Me.odtDatos.Rows(k).Item(7) = True Then
                             puntos.Add(Me.odtDatos.Rows(k).Item(1),
                                                  Me.odtDatos.Rows(k).Item(4))
                             puntos2.Add(Me.odtDatos.Rows(k).Item(1),
