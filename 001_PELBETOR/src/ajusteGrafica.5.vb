@@ -69,7 +69,8 @@ Partial Public Class ajusteGrafica
 
         If pulsado2 = True Then
             If pulsado1 = True And he_entrado_dragdrop = False Then
-                If HoverZGraph = True Then
+                ' The click that set the flag must have been on the graph, and so must the press now.
+                If HoverZGraph = True AndAlso zgcGrafica.ClientRectangle.Contains(zgcGrafica.PointToClient(MousePosition)) Then
                     ' The table is tagged with this window's number so that the drop target can
                     ' reject a drop back onto the same window.
                     Me.odtDatos.TableName = CInt(Me.numero_forms)
@@ -86,6 +87,7 @@ Partial Public Class ajusteGrafica
 
     Private Function zgcGrafica_MouseDownEvent(sender As Object, e As MouseEventArgs) As Boolean
         HoverZGraph = True
+        RemoveHandler Me.zgcGrafica.DragEnter, AddressOf zgcGrafica_DragEnter
         AddHandler Me.zgcGrafica.DragEnter, AddressOf zgcGrafica_DragEnter
         Return True
     End Function
@@ -95,7 +97,7 @@ Partial Public Class ajusteGrafica
 
         Me.odt_copiar = CType(e.Data.GetData(GetType(DataTable)), DataTable)
         ' An equal number means the data came from this window, so the drop is refused.
-        If Me.numero_forms <> CType(Me.odt_copiar.TableName, Double) Then
+        If Me.odt_copiar IsNot Nothing AndAlso Me.numero_forms <> CType(Me.odt_copiar.TableName, Double) Then
             If e.Data.GetDataPresent(GetType(ZedGraph.ZedGraphControl)) Then
                 e.Effect = DragDropEffects.Copy
                 Me.zgcGrafica.BorderStyle = BorderStyle.FixedSingle
