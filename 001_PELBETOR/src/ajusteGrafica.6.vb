@@ -25,6 +25,7 @@ Partial Public Class ajusteGrafica
         Dim oldCI As CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
         Dim usuario As DataTable
         Dim organizacion As DataTable
+        Dim miExcel As Excel.Application = Nothing
 
         Try
             usuario = New DataTable
@@ -37,14 +38,16 @@ Partial Public Class ajusteGrafica
 
             ' Column 14 holds the organisation logo as raw bytes. When it is Nothing, bm stays
             ' Nothing.
-            Dim bImg() As Byte = organizacion.Rows(0).Item(14)
+            Dim bImg() As Byte = If(IsDBNull(organizacion.Rows(0).Item(14)), Nothing, CType(organizacion.Rows(0).Item(14), Byte()))
             Dim bm As System.Drawing.Bitmap = Nothing
 
             If Not bImg Is Nothing Then
                 Using ms = New System.IO.MemoryStream(bImg, 0, bImg.Length)
                     ' Convertimos el array de bytes en formato btmap de la imagen.
                     ms.Write(bImg, 0, bImg.Length)
-                    bm = Image.FromStream(ms, True)
+                    Using img = Image.FromStream(ms, True)
+                        bm = New System.Drawing.Bitmap(img)
+                    End Using
                 End Using
             End If
 
@@ -53,7 +56,7 @@ Partial Public Class ajusteGrafica
             System.Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
 
             ' Define el aplicativo Excel
-            Dim miExcel As New Excel.Application()
+            miExcel = New Excel.Application()
             ' Creamos un libro de trabajo
             Dim oLibro As Excel._Workbook = miExcel.Workbooks.Add
             ' Obtenemos una hoja de la colección de todas las hojas del libro.
@@ -244,8 +247,8 @@ Partial Public Class ajusteGrafica
                 If celdaCheck.Value = True Then
 
                     ' f still points at the last row written by the previous block, so n = 1 moves
-                    ' to the next free row. n stays 0 only until the first point is written, which
-                    ' keeps the first block on fila + 1.
+                    ' to the next free row. n stays 0 only until the first block's headings are
+                    ' written, which keeps the first block on fila + 1.
                     f = f + n
 
 
@@ -366,6 +369,7 @@ Partial Public Class ajusteGrafica
 
 
                     Dim f2 As Integer = f + 1
+                    n = 1
                     'Exportamos los puntos usados
                     For Each row As DataRow In odtDatos.Rows
 
@@ -407,7 +411,11 @@ Partial Public Class ajusteGrafica
 
         Catch ex As Exception
             ' Any failure above, such as an empty user or organisation table or a malformed
-            ' "Recta" text, ends here as a message box. Rows already written stay in the workbook.
+            ' "Recta" text, ends here as a message box. The unfinished workbook is discarded.
+            If miExcel IsNot Nothing Then
+                miExcel.DisplayAlerts = False
+                miExcel.Quit()
+            End If
             MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Finally
             ' This runs on success and on failure, so the thread never keeps the forced en-US

@@ -28,6 +28,7 @@ Namespace Microsoft.Office.Interop.Excel
             End Set
         End Property
         Private _visible As Boolean
+        Public Property DisplayAlerts As Boolean = True
 
         Public Sub Quit()
         End Sub
