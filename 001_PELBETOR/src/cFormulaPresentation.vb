@@ -33,6 +33,7 @@ Public Module FormulaPresentation
             ' Stripping ".Image" turns the resource key into the picture name, "PictureBox1",
             ' which is the form KindForPicture matches on.
             If image IsNot Nothing Then images.Add(CType(image.Clone(), Image)) : kinds.Add(AppliedFormula.KindForPicture(member.Replace(".Image", "")))
+            If image IsNot Nothing Then image.Dispose()
         Next
         Return New FormulaViewerWindow(images.ToArray(), "Relaciones del modelo", kinds.ToArray())
     End Function
