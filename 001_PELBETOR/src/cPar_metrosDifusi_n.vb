@@ -119,14 +119,14 @@ Partial Public Class parámetrosDifusion
                     ' cbxD_formatamaño_SelectedIndexChanged splits the display text at the first
                     ' '#' to find the title again. A title that contains '#' would no longer match
                     ' the grid rows.
-                    newrow(0) = separartitulo + "   #   D= " + Format(odtD_calculado.Rows(b).Item(2), "Standard") + "   ##   factor= " + Format(odtD_calculado.Rows(b).Item(1), "Standard") + "   ##   m= " + Format(odtPuntoscalculados.Rows(b).Item(1), "Standard") + "   ##   |r|= " & odtPuntoscalculados.Rows(b).Item(2)
-                    newrow(1) = odtD_calculado.Rows(a).Item(2)
-                    newrow(2) = odtD_calculado.Rows(a).Item(1)
+                    newrow(0) = separartitulo + "   #   D= " + Format(odtD_calculado.Rows(b).Item(2), "Standard") + "   ##   factor= " + Format(odtD_calculado.Rows(b).Item(1), "Standard") + "   ##   m= " + Format(odtPuntoscalculados.Rows(a).Item(1), "Standard") + "   ##   |r|= " & odtPuntoscalculados.Rows(a).Item(2)
+                    newrow(1) = odtD_calculado.Rows(b).Item(2)
+                    newrow(2) = odtD_calculado.Rows(b).Item(1)
                     newrow(3) = odtPuntoscalculados.Rows(a).Item(1)
                     newrow(4) = odtPuntoscalculados.Rows(a).Item(2)
                     ' This is kb·T/D scaled by 10^9. It needs a numeric txtTemperatura, and
                     ' nothing here catches a failed conversion.
-                    newrow(5) = Format(kb * CDbl(txtTemperatura.Text) * 1000000000 / odtD_calculado.Rows(a).Item(2), "Scientific")
+                    newrow(5) = Format(kb * CDbl(txtTemperatura.Text) * 1000000000 / odtD_calculado.Rows(b).Item(2), "Scientific")
                     odtDFormas.Rows.Add(newrow)
                 End If
             Next
@@ -259,10 +259,11 @@ Partial Public Class parámetrosDifusion
             bl_Temperatura_introducida = True
             Dim temp As String() = txtTemp_muestra.Text.Split(".")
             If temp.Length > 1 Then
-                ' A decimal point becomes a comma, so "37.5" is stored as "37,5". txtTemperatura
+                ' A decimal point becomes the current culture's decimal separator, so with a comma
+                ' separator "37.5" is stored as "37,5". txtTemperatura
                 ' gets the same text, and every formula reads the temperature from there through
                 ' CDbl with the current culture.
-                txtTemp_muestra.Text = temp(0) & "," & temp(1)
+                txtTemp_muestra.Text = temp(0) & System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator & temp(1)
             End If
             txtTemperatura.Text = txtTemp_muestra.Text
         Else
