@@ -325,7 +325,7 @@ Public Class gestionDatos
         ' A drag starts only when a press began in dgvPuntos and both buttons read as newly
         ' pressed on the same 500 ms tick. he_entrado_dragdrop stops a second start until both
         ' buttons read otherwise.
-        If pulsaBotondgvPuntos = True Then
+        If pulsaBotondgvPuntos = True AndAlso indice_DragAndDropPuntos >= 0 Then
             If Lbutton_izqd = True Then
                 If Lbutton_derch = True Then
                     If he_entrado_dragdrop = False Then
@@ -366,9 +366,8 @@ Public Class gestionDatos
 
         '''''''''VUELCA EN zgcP_Sistema
         If (odtZg_Psistema.Rows.Count <> 0) Then
-            ' Every row dropped so far is walked, not only the new one, and each adds a curve to
-            ' the pane's existing curves.
-            For a As Integer = 0 To odtZg_Psistema.Rows.Count - 1
+            ' Only the row just dropped is walked; it adds one curve to the pane's existing curves.
+            For a As Integer = odtZg_Psistema.Rows.Count - 1 To odtZg_Psistema.Rows.Count - 1
 
                 Dim listap As New PointPairList
 
