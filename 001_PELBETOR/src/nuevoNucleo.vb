@@ -20,9 +20,12 @@ Public Class nuevoNucleo
         odc_Nucelos = New SQLiteCommandBuilder(oda_Nucleos)
 
         oConexion.Open()
-        ' Fill also loads the table's columns, which NewRow needs.
-        oda_Nucleos.Fill(odt_Nucleos)
-        oConexion.Close()
+        Try
+            ' Fill also loads the table's columns, which NewRow needs.
+            oda_Nucleos.Fill(odt_Nucleos)
+        Finally
+            oConexion.Close()
+        End Try
     End Sub
 
     Private Sub btnVolver_Click(sender As Object, e As EventArgs) Handles btnVolver.Click
@@ -53,9 +56,14 @@ Public Class nuevoNucleo
 
             odt_Nucleos.Rows.Add(newFila)
 
-            oda_Nucleos.Update(odt_Nucleos)
-
-            oConexion.Close()
+            Try
+                oda_Nucleos.Update(odt_Nucleos)
+            Catch
+                odt_Nucleos.RejectChanges()
+                Throw
+            Finally
+                oConexion.Close()
+            End Try
             Try
                 ' The owner may be either window. A cast to the other type, or a missing owner,
                 ' throws and is ignored, so only the matching window is refreshed.
