@@ -89,6 +89,7 @@ Public Class nuevoPatron
                 odc_Patrones = New SQLiteCommandBuilder(oda_Patrones)
 
                 oConexion.Open()
+                odt_Patrones.Clear()
                 oda_Patrones.Fill(odt_Patrones)
 
 
