@@ -56,6 +56,7 @@ Public Class opcionesInformeDifusion
             chkLogotipo.Enabled = True
         Else
             chkLogotipo.Enabled = False
+            chkLogotipo.Checked = False
         End If
     End Sub
 
@@ -67,6 +68,8 @@ Public Class opcionesInformeDifusion
         Else
             chkTelefono.Enabled = False
             chkeMail.Enabled = False
+            chkTelefono.Checked = False
+            chkeMail.Checked = False
         End If
     End Sub
 
