@@ -22,7 +22,7 @@ Partial Class parámetrosDifusion
             ' Fits the working area with a 48 × 72 px margin. A 1920 × 1040 area gives 1280 × 900;
             ' a 1280 × 720 area gives 1232 × 648.
             ClientSize = New Size(Math.Min(1280, workingArea.Width - 48), Math.Min(900, workingArea.Height - 72))
-            MinimumSize = SizeFromClientSize(New Size(1240, 780))
+            MinimumSize = SizeFromClientSize(New Size(Math.Min(1240, ClientSize.Width), Math.Min(780, ClientSize.Height)))
             StartPosition = FormStartPosition.CenterParent
 
             ' Assigns scientificConditionsCard, so it must run before that card is placed in row
