@@ -195,8 +195,8 @@ Partial Class parámetrosDifusion
             .Margin = New Padding(4)
         }
         AddHandler glyph.Paint, Sub(sender, e)
-                                    Dim ink As New Drawing.Pen(StudioTheme.BorderStrong) With {.Width = 1.2F}
-                                    Dim accent As New Drawing.Pen(StudioTheme.Accent) With {.Width = 2.0F}
+                                    Using ink As New Drawing.Pen(StudioTheme.BorderStrong, 1.2F),
+                                          accent As New Drawing.Pen(StudioTheme.Accent, 2.0F)
                                     Dim centerX = CSng(glyph.Width / 2)
                                     Dim centerY = CSng(glyph.Height / 2)
                                     If geometry = 0 Then
@@ -204,7 +204,9 @@ Partial Class parámetrosDifusion
                                         ' shorter side.
                                         Dim d = Math.Min(glyph.Width, glyph.Height) - 18
                                         e.Graphics.DrawEllipse(ink, CSng(centerX - d / 2), CSng(centerY - d / 2), d, d)
-                                        e.Graphics.FillEllipse(New Drawing.SolidBrush(StudioTheme.AccentDim), centerX - 5, centerY - 5, 10, 10)
+                                        Using dotBrush As New Drawing.SolidBrush(StudioTheme.AccentDim)
+                                            e.Graphics.FillEllipse(dotBrush, centerX - 5, centerY - 5, 10, 10)
+                                        End Using
                                     Else
                                         ' These rectangles are fixed, not scaled, and are sized
                                         ' for the 98 px glyph column set in ScientificModelCard.
@@ -213,6 +215,7 @@ Partial Class parámetrosDifusion
                                         e.Graphics.DrawEllipse(ink, outer)
                                         e.Graphics.DrawEllipse(accent, inner)
                                     End If
+                                    End Using
                                 End Sub
         Return glyph
     End Function
@@ -555,11 +558,11 @@ Partial Class parámetrosDifusion
         End If
         Dim showHint As New System.EventHandler(Sub(sender, e)
                                                     ' A non-empty string Tag takes the place of the
-                                                    ' field's text in the hint, so fields tagged
-                                                    ' "studio:metric" show that tag rather than their
+                                                    ' field's text in the hint, except "studio:" style
+                                                    ' markers such as "studio:metric", which show the
                                                     ' value.
                                                     Dim source = TryCast(field.Tag, String)
-                                                    If String.IsNullOrWhiteSpace(source) Then source = field.Text
+                                                    If String.IsNullOrWhiteSpace(source) OrElse source.StartsWith("studio:", StringComparison.Ordinal) Then source = field.Text
                                                     scientificValueHints.SetToolTip(field, caption & " · " & source)
                                                 End Sub)
         ' The handler is attached only the first time a field is seen, so repeated calls don't
