@@ -126,10 +126,10 @@ Partial Public Class parámetrosDifusion
     Dim delta1_STEBPP_numero(5) As Double
 
     ''' <summary>
-    ''' The string is converted to Double at run time with the current culture. The comma is
-    ''' read as a decimal separator only under cultures that use one.
+    ''' Boltzmann constant in J/K, written as a numeric literal so its value does not depend
+    ''' on the current culture.
     ''' </summary>
-    Dim constanteKb As Double = "1,3806504e-23"
+    Dim constanteKb As Double = 1.3806504E-23
     Dim bl_existeaqus As Boolean = False
 
     Private ReadOnly scientificHintFields As New HashSet(Of Control)
