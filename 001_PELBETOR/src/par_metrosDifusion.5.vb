@@ -163,8 +163,12 @@ Partial Public Class parámetrosDifusion
 
                 If lnIter = 96 Then
                 ElseIf lnIter = 97 Then
+                    acn = incrementofrascacioncilindro
                 ElseIf lnIter = 98 Then
+                    gcn = incrementofrascacioncilindro
                 ElseIf lnIter = 99 Then
+                    acn = Math.Abs(acn) - Math.Abs(gcn)
+                    gcn = Math.Abs(gcn) - Math.Abs(incrementofrascacioncilindro)
                     If acn < 0 Then
                         acn = acn * -1
                     End If
@@ -390,7 +394,7 @@ finBucle:   If seguir Then
                 If txtQWirtz.Text >= 1 Then
                     'ELIPSOIDE PROLATO
                     myradio = Math.Sqrt(Math.Pow(txtQWirtz.Text, 2) - 1)
-                    myradio = myradio / ((Math.Pow(txtQWirtz.Text, (2 / 3))) * Math.Atan(Math.Sqrt(Math.Pow(txtQWirtz.Text, 2) - 1)))
+                    myradio = If(myradio = 0, 1.0#, myradio / ((Math.Pow(txtQWirtz.Text, (2 / 3))) * Math.Atan(Math.Sqrt(Math.Pow(txtQWirtz.Text, 2) - 1))))
                     ' radius = friction / (shape term · factor · π · viscosity) × 10^10, the same
                     ' scaling as the cylinder.
                     radio = Strings.Format(((txtfriccion.Text / (myradio * frascacionElipsoide * Math.PI * txtViscosidad.Text)) * Math.Pow(10, 10)), "Standard")
@@ -410,8 +414,12 @@ finBucle:   If seguir Then
 
                 If lnIter = 96 Then
                 ElseIf lnIter = 97 Then
+                    acn = incrementofrascacioncilindro
                 ElseIf lnIter = 98 Then
+                    gcn = incrementofrascacioncilindro
                 ElseIf lnIter = 99 Then
+                    acn = Math.Abs(acn) - Math.Abs(gcn)
+                    gcn = Math.Abs(gcn) - Math.Abs(incrementofrascacioncilindro)
                     If acn < 0 Then
                         acn = acn * -1
                     End If
@@ -521,7 +529,7 @@ finBucle:   If seguir Then
             If txtQ.Text >= 1 Then
                 'ELIPSOIDE PROLATO
                 myradio = Math.Sqrt(Math.Pow(txtQ.Text, 2) - 1)
-                myradio = myradio / ((Math.Pow(txtQ.Text, (2 / 3))) * Math.Atan(Math.Sqrt(Math.Pow(txtQ.Text, 2) - 1)))
+                myradio = If(myradio = 0, 1.0#, myradio / ((Math.Pow(txtQ.Text, (2 / 3))) * Math.Atan(Math.Sqrt(Math.Pow(txtQ.Text, 2) - 1))))
                 txtElipsoide.Text = Strings.Format(((txtfriccion.Text / (myradio * factorC * Math.PI * txtViscosidad.Text)) * Math.Pow(10, 10)), "Standard")
                 ' Prolate semi-axes keep the equivalent volume: a = R/Q^(1/3) and b = Q·a, so a²·b
                 ' = R³. For R = 10 and Q = 8, a = 5 and b = 40.
