@@ -22,10 +22,10 @@ Partial Public Class parámetrosDifusion
         Dim Rd As Double = txtrd.Text
         Dim Radio As Double = txtResfera.Text
         Dim FactorWirtzEsferaViejo, FactorWirtzEsferaNuevo As Double
-        ' Starting "old" at 6 makes the loop run unless the first factor is already within Epsilon
-        ' of 6. With Rd = 0, fa1 = 0 and fa2 = 1, so the factor is exactly 6, the loop is skipped,
-        ' cont stays 0 and txtRwirtz is left unchanged.
-        FactorWirtzEsferaViejo = 6
+        ' Starting "old" at the largest Double makes the loop run at least once, so txtRwirtz is
+        ' always set. With Rd = 0, fa1 = 0 and fa2 = 1, so the factor is exactly 6 and one pass
+        ' runs.
+        FactorWirtzEsferaViejo = Double.MaxValue
         Dim fa1 As Double = (3 * Rd) / (2 * Radio)
         Dim fa2 As Double = 1 / (1 + (Rd / Radio))
         ' Example: Rd 1, Radio 2 gives fa1 0.75 and fa2 0.667, so the factor is 6 / 1.417 ≈ 4.24.
@@ -90,8 +90,7 @@ Partial Public Class parámetrosDifusion
             End If
         End While
 
-        ' The count shown is the number of passes, so 0 means the first factor already met
-        ' Epsilon.
+        ' The count shown is the number of passes, which is at least one.
         gb1.Text = st_Iteracion & " " & cont
         Dim iter1 As ZedGraph.LineItem = Pane1.AddCurve("", Puntos1, Color.Red, SymbolType.Diamond)
         iter1.Label.IsVisible = False
@@ -118,8 +117,7 @@ Partial Public Class parámetrosDifusion
 
         ' The sweep carries on from the converged radius: Rd takes Reactual + deltaRd, then +
         ' 2·deltaRd, and so on. Example: converged 5.00, deltaRd 0.5, numIterRd 3 gives Rd 5.5,
-        ' 6.0, 6.5. If Rd was 0, the loop above never ran, so Reactual is still 0 and the sweep
-        ' starts at deltaRd.
+        ' 6.0, 6.5.
         For i = 0 To numIterRd - 1
             Reactual += deltaRd
             Rd = Reactual
@@ -210,8 +208,8 @@ Partial Public Class parámetrosDifusion
         Dim Rd As Double = txtrd.Text
         Dim Radio As Double = txtResfera.Text
         Dim FactorChenEsferaViejo, FactorChenEsferaNuevo As Double
-        ' Same start as the Wirtz run: with Rd = 0 the factor is exactly 6 and no pass runs.
-        FactorChenEsferaViejo = 6
+        ' Same start as the Wirtz run: at least one pass runs, also with Rd = 0.
+        FactorChenEsferaViejo = Double.MaxValue
         FactorChenEsferaNuevo = Rd / Radio
         ' Example: Rd 1, Radio 2 gives 0.5^2.234 ≈ 0.213, 1 + 0.695·0.213 ≈ 1.148, and a factor ≈
         ' 5.23. A negative ratio gives NaN, the comparison in the While is then False, and the
