@@ -239,7 +239,7 @@ Partial Public Class parámetrosDifusion
         zgcIterElipsoideWirtz.Refresh()
 
         Dim Rstokes As Double = CDbl(txtrd.Text)
-        Dim Ra As Double = CDbl(txtCilindro.Text)
+        Dim Ra As Double = CDbl(txtElipsoide.Text)
         Dim Rwirtz As Double
         Dim FcilindroElip As Double = 6.0#
 
@@ -299,7 +299,7 @@ Partial Public Class parámetrosDifusion
                     Dim gammaQ, betaP As Double
                     gammaQ = Math.Sqrt(CDbl(txtQ.Text) ^ 2 - 1)
                     betaP = CDbl(txtQ.Text) ^ (2 / 3) * Math.Atan(Math.Sqrt(CDbl(txtQ.Text) ^ 2 - 1))
-                    betaP = gammaQ / betaP
+                    betaP = If(gammaQ = 0, 1.0#, gammaQ / betaP)
                     txtWirtzElipsoide.Text = Format(CDbl(txtfriccion.Text) / (betaP * Rwirtz * Math.PI * CDbl(txtViscosidad.Text)) * (10 ^ 10), "Standard")
 
                     'factor q<1
