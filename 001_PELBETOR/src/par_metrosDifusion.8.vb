@@ -39,7 +39,9 @@ Partial Public Class parámetrosDifusion
                     Dim Kesf As Double
                     Dim Cesf As Double
                     Dim coeficienteTemperatura As Double
-
+                    Dim Fr1 As Double
+                    Dim Fr2 As Double
+                    Dim Fr3 As Double
                     Dim DrSc As Double
                     Dim Dtend As Double
                     Dim Dreal As Double
@@ -125,8 +127,11 @@ Partial Public Class parámetrosDifusion
                             p = p + 1
                             DifCesfCtes = Kesf - Cesf
                             If p = 96 Then
+                                Fr1 = DifCesfCtes
                             ElseIf p = 97 Then
+                                Fr2 = DifCesfCtes
                             ElseIf p = 98 Then
+                                Fr3 = DifCesfCtes
                             ElseIf p = 99 Then
                                 If Dtend < 0 Then
                                     Dtend = Dtend * -1
@@ -134,6 +139,8 @@ Partial Public Class parámetrosDifusion
                                 If Dreal < 0 Then
                                     Dreal = Dreal * -1
                                 End If
+                                Dtend = Math.Abs(Fr1) - Math.Abs(Fr2)
+                                Dreal = Math.Abs(Fr2) - Math.Abs(Fr3)
                                 If Dtend < Epsilon And Dreal < Epsilon Then
                                     Kesf = (Kesf + Cesf) / 2
                                     Exit Do
@@ -303,8 +310,8 @@ Partial Public Class parámetrosDifusion
                     curveF.Label.IsVisible = False
                     curveF.Line.Width = 1
                     curveF.Symbol.Fill = New Fill(Color.White)
-                    zgcIterEsferaWirtz.IsShowHScrollBar = True
-                    zgcIterEsferaWirtz.IsShowVScrollBar = True
+                    zgcCilindroChen.IsShowHScrollBar = True
+                    zgcCilindroChen.IsShowVScrollBar = True
                     zgcCilindroChen.IsAutoScrollRange = True
                     zgcCilindroChen.IsScrollY2 = True
                     zgcCilindroChen.IsShowPointValues = True
@@ -392,12 +399,12 @@ Partial Public Class parámetrosDifusion
 #End Region
 
     ''' <summary>
-    ''' KeyDown fires before the key changes the text, so the flag reflects the text as it was. The
-    ''' first key typed into an empty box leaves it False, and a key that empties the box leaves it
-    ''' True.
+    ''' KeyDown fires before the key changes the text. Backspace or Delete in an empty box leaves
+    ''' the flag False; any other key marks the viscosity as typed by hand. Validating returns it to
+    ''' the equations when the text is not numeric.
     ''' </summary>
     Private Sub txtViscosidad_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles txtViscosidad.KeyDown
-        If txtViscosidad.Text = Nothing Then
+        If txtViscosidad.Text = Nothing AndAlso (e.KeyCode = Keys.Back OrElse e.KeyCode = Keys.Delete) Then
             bl_txtViscosidadManual = False
         Else
             bl_txtViscosidadManual = True
