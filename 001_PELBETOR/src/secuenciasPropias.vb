@@ -36,6 +36,7 @@ Public Class secuenciasPropias
             oConexion.Close()
 
         Catch ex As Exception
+            oConexion.Close()
             MessageBox.Show("Ha ocurrido un error: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
@@ -88,6 +89,7 @@ Public Class secuenciasPropias
                             End If
                         Else
                             complete = False
+                            Exit For
                         End If
                     Next
                 Else
@@ -146,6 +148,7 @@ Public Class secuenciasPropias
                             End If
                         Else
                             complete = False
+                            Exit For
                         End If
                     Next
 
@@ -217,6 +220,7 @@ Public Class secuenciasPropias
                             End If
                         Else
                             complete = False
+                            Exit For
                         End If
                     Next
 
@@ -268,6 +272,7 @@ Public Class secuenciasPropias
                             End If
                         Else
                             complete = False
+                            Exit For
                         End If
                     Next
                 Else 'secuencia incompleta P 107+ D 11 o "" Dx, encimas de si se usan mas encimas el valor mayor que tenga sera "" Dx-x
@@ -342,9 +347,15 @@ Public Class secuenciasPropias
                     ' Now() stores local date and time, not UTC.
                     nuevafila(5) = Now()
                     odt_secuencia.Rows.Add(nuevafila)
-                    oConexion.Open()
-                    oda_secuencias.Update(odt_secuencia)
-                    oConexion.Close()
+                    Try
+                        oConexion.Open()
+                        oda_secuencias.Update(odt_secuencia)
+                    Catch
+                        odt_secuencia.RejectChanges()
+                        Throw
+                    Finally
+                        oConexion.Close()
+                    End Try
                     Try
                         ' Any exception is swallowed so the form still closes when the owner is
                         ' Nothing or is not _Missecuencias.

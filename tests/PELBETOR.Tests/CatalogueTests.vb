@@ -144,6 +144,13 @@ Public Class CatalogueTests
             For Each pair In {"txtNombre:propia", "txtDe:D20+P30", "txtDem:P30"}
                 Find(Of TextBox)(dialog, pair.Split(":"c)(0)).Text = pair.Split(":"c)(1)
             Next
+            ' A term left empty between two plus signs is refused, and nothing is stored.
+            Find(Of TextBox)(dialog, "txtDem").Text = "P1++D2"
+            Click(dialog, "btnAceptar")
+            Assert.Equal({"Información"}, boxes)
+            Assert.Equal(0L, Scalar("select count(*) from misecuencia"))
+            boxes.Clear()
+            Find(Of TextBox)(dialog, "txtDem").Text = "P30"
             Click(dialog, "btnAceptar")
             Assert.Equal(1, Grid(editor, "dgvMisecuencia").Rows.Cast(Of DataGridViewRow)().Count(Function(r) Equals(r.Cells(2).Value, "PROPIA")))
 
