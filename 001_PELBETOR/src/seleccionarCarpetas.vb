@@ -223,21 +223,21 @@ Public Class seleccionarCarpetas
 
    ''' <summary>
    ''' A typed number is looked up among the folder numbers. If nothing matches, int_de keeps its
-   ''' previous index. The text is converted as Int16, so it must fit that range.
+   ''' previous index. The text is compared as a Double, so a fractional value matches nothing.
    ''' </summary>
    Private Sub cbxDe_Validated(sender As Object, e As EventArgs) Handles cbxDe.Validated
       Dim i As Integer
       If cambio_indice_de = False Then
          If IsNumeric(cbxDe.Text) Then
             For i = 0 To numero_carpeta_de.Length - 1 Step 1
-               If numero_carpeta_de(i) = Convert.ToInt16(cbxDe.Text) Then
+               If numero_carpeta_de(i) = CDbl(cbxDe.Text) Then
                   int_de = i
                   Exit For
                End If
             Next
-            cambio_indice_de = False
          End If
       End If
+      cambio_indice_de = False
    End Sub
 
    ''' <summary>
@@ -249,13 +249,13 @@ Public Class seleccionarCarpetas
       If cambio_indice_hasta = False Then
          If IsNumeric(cbxHasta.Text) Then
             For i = 0 To numero_carpeta_de.Length - 1 Step 1
-               If numero_carpeta_de(i) = Convert.ToInt16(cbxHasta.Text) Then
+               If numero_carpeta_de(i) = CDbl(cbxHasta.Text) Then
                   int_hasta = i
                   Exit For
                End If
             Next
-            cambio_indice_hasta = False
          End If
       End If
+      cambio_indice_hasta = False
    End Sub
 End Class
