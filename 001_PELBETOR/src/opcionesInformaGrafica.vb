@@ -62,11 +62,12 @@ Public Class opcionesInformaGrafica
             Me.chkLogotipo.Enabled = True
         Else
             Me.chkLogotipo.Enabled = False
+            Me.chkLogotipo.Checked = False
         End If
     End Sub
 
     ''' <summary>
-    ''' Disabling these boxes does not clear them, so their Checked state still reaches the report.
+    ''' Disabling these boxes also clears them, so their Checked state does not reach the report.
     ''' </summary>
     Private Sub chkNombre_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkNombre.CheckedChanged
         If Me.chkNombre.Checked Then
@@ -75,6 +76,8 @@ Public Class opcionesInformaGrafica
         Else
             Me.chkTelefono.Enabled = False
             Me.chkeMail.Enabled = False
+            Me.chkTelefono.Checked = False
+            Me.chkeMail.Checked = False
         End If
     End Sub
 

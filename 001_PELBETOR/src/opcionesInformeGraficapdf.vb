@@ -60,14 +60,15 @@ Public Class opcionesInformeGraficapdf
     End Sub
 
     ''' <summary>
-    ''' The logo option only applies with identification data. Disabling keeps its Checked value,
-    ''' which is still passed on.
+    ''' The logo option only applies with identification data. Disabling also clears it, so it is
+    ''' not passed on.
     ''' </summary>
     Private Sub chkDatosGrInvestigacion_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkDatosGrInvestigacion.CheckedChanged
         If chkDatosGrInvestigacion.Checked Then
             chkLogotipo.Enabled = True
         Else
             chkLogotipo.Enabled = False
+            chkLogotipo.Checked = False
         End If
     End Sub
 
@@ -81,6 +82,8 @@ Public Class opcionesInformeGraficapdf
         Else
             chkTelefono.Enabled = False
             chkeMail.Enabled = False
+            chkTelefono.Checked = False
+            chkeMail.Checked = False
         End If
     End Sub
 
