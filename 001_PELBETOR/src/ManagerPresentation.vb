@@ -31,7 +31,7 @@ Friend Module ManagerPresentation
             window.Text = "PelbeTor · Catálogos y proyectos"
 
             Dim work = Screen.FromControl(window).WorkingArea
-            window.MinimumSize = New Size(1120, 740)
+            window.MinimumSize = New Size(Math.Min(1120, work.Width), Math.Min(740, work.Height))
             ' Fits the work area minus a margin. On 1366x768 this gives min(1280, 1318) = 1280 and
             ' min(820, 696) = 696. The form bounds still cannot go below MinimumSize.
             window.ClientSize = New Size(Math.Min(1280, work.Width - 48), Math.Min(820, work.Height - 72))
