@@ -44,7 +44,9 @@ Partial Public Class parámetrosDifusion
                     If Not byteImage Is Nothing Then
                         Using ms As New IO.MemoryStream(byteImage, 0, byteImage.Length)
                             ms.Write(byteImage, 0, byteImage.Length)
-                            imagenLogotipo = Image.FromStream(ms, True)
+                            Using img = Image.FromStream(ms, True)
+                                imagenLogotipo = New Bitmap(img)
+                            End Using
                         End Using
                     End If
 
@@ -830,14 +832,13 @@ Partial Public Class parámetrosDifusion
 
                             ' The ratio q picks the formula. For q ≥ 1 the arctangent form is
                             ' used, and for q < 1 the logarithmic form. At exactly q = 1 the
-                            ' arctangent branch computes 0 / (1·atan 0) = 0/0, which is NaN
-                            ' without an exception. Values of q at or below 0 also give NaN or
-                            ' infinities.
+                            ' arctangent branch would compute 0/0, so L takes the sphere's value
+                            ' 1. Values of q at or below 0 give NaN or infinities.
                             If CDbl(txtQ.Text) >= 1 Then
                                 L = Math.Sqrt(CDbl(txtQ.Text) ^ 2 - 1)
                                 ' Example: q = 2 gives sqrt(3) = 1.732 over 2^(2/3)·atan(1.732) =
                                 ' 1.587·1.0472 = 1.662, so L ≈ 1.042.
-                                L = L / ((CDbl(txtQ.Text) ^ (2 / 3)) * Math.Atan(Math.Sqrt(CDbl(txtQ.Text) ^ 2 - 1)))
+                                L = If(L = 0, 1.0#, L / ((CDbl(txtQ.Text) ^ (2 / 3)) * Math.Atan(Math.Sqrt(CDbl(txtQ.Text) ^ 2 - 1))))
 
                                 reeElipsoide = Format(reff / (L * factorC * Math.PI * ViscosidadTemperatura) * (10 ^ 10), "Standard") ' The molec. diffussion coeff.
                                 ' When q ≥ 1, a is ree divided by q^(1/3). Example: ree = 3, q = 2
