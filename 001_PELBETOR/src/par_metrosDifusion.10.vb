@@ -879,7 +879,7 @@ Partial Public Class parámetrosDifusion
 
 
                 Catch ex As Exception
-
+                    Throw
                 End Try
                 ' Visual Basic strings have no escape sequences, so \\ here is two backslashes.
                 ' LegacyEnvironment makes the TEMP folder in the program folder. The fixed name means
