@@ -6,8 +6,8 @@ Imports PELBETOR.Focus
 Imports ZedGraph
 
 ''' <summary>
-''' Resonance picking in the main window (issue 3), the signed-window review and Y scale (issue 17)
-''' and the point values of the diffusion window's six result plots (issue 18).
+''' Resonance picking in the main window, the signed-window review and Y scale, and the point
+''' values of the diffusion window's six result plots.
 ''' </summary>
 Public Class PickingAndReviewTests
     Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
