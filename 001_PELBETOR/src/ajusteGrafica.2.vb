@@ -14,19 +14,19 @@ Partial Public Class ajusteGrafica
     ''' </summary>
     Private Sub ScanKeyboard()
 
-        If GetAsyncKeyState(&H27) = 0 Then
+        If GetAsyncKeyState(Keys.Right) = 0 Then
 
-            If GetAsyncKeyState(&H25) = 0 Then
+            If GetAsyncKeyState(Keys.Left) = 0 Then
 
-                If GetAsyncKeyState(&H26) = 0 Then
+                If GetAsyncKeyState(Keys.Up) = 0 Then
 
-                    If GetAsyncKeyState(&H28) = 0 Then
+                    If GetAsyncKeyState(Keys.Down) = 0 Then
 
-                        If GetAsyncKeyState(&H71) <> 0 Then
+                        If GetAsyncKeyState(Keys.F2) <> 0 Then
 
                             teclapulsada = True
                         Else
-                            If GetAsyncKeyState(CInt(Keys.ControlKey)) <> 0 Then
+                            If GetAsyncKeyState(Keys.ControlKey) <> 0 Then
                                 teclapulsada = True
                             End If
 
