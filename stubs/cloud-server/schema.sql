@@ -1,5 +1,5 @@
 -- Stands for the maker's cloud database, which cannot be had: the database, the three tables and
--- the columns that MySqlCloudRepository (001_PELBETOR/src/LegacyCloud.vb) reads and writes, one
+-- the columns that MySqlCloudRepository (PELBETOR/LegacyCloud.vb) reads and writes, one
 -- organisation, one active user for local use, and the service account the imported connection
 -- string signs in with. Loaded once by start.sh into a new data folder.
 -- df_usuarios is read by position: 0 user id, 1 organisation id, 3 user name, 4 password

@@ -10,7 +10,7 @@ Public Class CloudTests
     Private Shared ReadOnly ServerConfiguration As New Lazy(Of String)(AddressOf StartServer)
 
     Private Shared Function StartServer() As String
-        Dim script = Path.GetFullPath(Path.Combine(ProgramFolder, "..", "..", "..", "..", "..", "stubs", "cloud-server", "start.sh"))
+        Dim script = Path.GetFullPath(Path.Combine(ProgramFolder, "..", "..", "..", "..", "stubs", "cloud-server", "start.sh"))
         Using run = Process.Start(New ProcessStartInfo("bash", """" & script & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
             Dim output = run.StandardOutput.ReadToEnd()
             Dim errors = run.StandardError.ReadToEnd()

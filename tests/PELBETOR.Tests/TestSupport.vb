@@ -7,7 +7,7 @@ Imports System.Threading
 ''' </summary>
 Public Module TestSupport
     Private Const Hidden As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-    Public ReadOnly ProgramFolder As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(TestSupport).Assembly.Location), "..", "..", "..", "..", "..", "001_PELBETOR", "src", "bin", "Debug", "net48"))
+    Public ReadOnly ProgramFolder As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(TestSupport).Assembly.Location), "..", "..", "..", "..", "..", "PELBETOR", "bin", "Debug", "net48"))
     ''' <summary>The windows that existed when each program was started, by process id.</summary>
     Private ReadOnly WindowsBefore As New Dictionary(Of Integer, String())()
 
