@@ -24,11 +24,9 @@ Partial Public Class parámetrosDifusion
                 ElseIf CDbl(txtQ.Text) >= 1 Then
 
                     ' Q >= 1 branch: cf = √(Q²−1) / (Q^(2/3)·atan√(Q²−1)). For Q = 2: √3 ≈ 1.732,
-                    ' atan ≈ 1.047 and 2^(2/3) ≈ 1.587, so cf ≈ 1.042. At Q = 1 exactly, the
-                    ' numerator and the atan are both 0, so cf takes the sphere's value 1.
-                    Dim cf As Double
-                    cf = Math.Sqrt((CDbl(CDbl(txtQ.Text) ^ 2) - 1))
-                    cf = If(cf = 0, 1.0#, cf / (CDbl(txtQ.Text) ^ (2 / 3) * Math.Atan(Math.Sqrt((CDbl(CDbl(txtQ.Text) ^ 2) - 1)))))
+                    ' atan ≈ 1.047 and 2^(2/3) ≈ 1.587, so cf ≈ 1.042. At Q = 1 exactly, cf takes the
+                    ' sphere's value 1.
+                    Dim cf As Double = ChenIteration.EllipsoidShapeFactor(CDbl(txtQ.Text))
 
 
                     ' The 10^10 multiplies the whole quotient after the division. A zero viscosity

@@ -393,8 +393,7 @@ finBucle:   If seguir Then
                 ' oblate form with ln((1+√(1−Q²))/Q), which needs Q greater than 0.
                 If txtQWirtz.Text >= 1 Then
                     'ELIPSOIDE PROLATO
-                    myradio = Math.Sqrt(Math.Pow(txtQWirtz.Text, 2) - 1)
-                    myradio = If(myradio = 0, 1.0#, myradio / ((Math.Pow(txtQWirtz.Text, (2 / 3))) * Math.Atan(Math.Sqrt(Math.Pow(txtQWirtz.Text, 2) - 1))))
+                    myradio = ChenIteration.EllipsoidShapeFactor(CDbl(txtQWirtz.Text))
                     ' radius = friction / (shape term · factor · π · viscosity) × 10^10, the same
                     ' scaling as the cylinder.
                     radio = Strings.Format(((txtfriccion.Text / (myradio * frascacionElipsoide * Math.PI * txtViscosidad.Text)) * Math.Pow(10, 10)), "Standard")
@@ -528,8 +527,7 @@ finBucle:   If seguir Then
             Dim myradio As Double
             If txtQ.Text >= 1 Then
                 'ELIPSOIDE PROLATO
-                myradio = Math.Sqrt(Math.Pow(txtQ.Text, 2) - 1)
-                myradio = If(myradio = 0, 1.0#, myradio / ((Math.Pow(txtQ.Text, (2 / 3))) * Math.Atan(Math.Sqrt(Math.Pow(txtQ.Text, 2) - 1))))
+                myradio = ChenIteration.EllipsoidShapeFactor(CDbl(txtQ.Text))
                 txtElipsoide.Text = Strings.Format(((txtfriccion.Text / (myradio * factorC * Math.PI * txtViscosidad.Text)) * Math.Pow(10, 10)), "Standard")
                 ' Prolate semi-axes keep the equivalent volume: a = R/Q^(1/3) and b = Q·a, so a²·b
                 ' = R³. For R = 10 and Q = 8, a = 5 and b = 40.

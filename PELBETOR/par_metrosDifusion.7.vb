@@ -296,10 +296,7 @@ Partial Public Class parámetrosDifusion
             If bl_factorQ = True Then
                 'factor q>=1
                 If CDbl(txtQ.Text) >= 1 Then
-                    Dim gammaQ, betaP As Double
-                    gammaQ = Math.Sqrt(CDbl(txtQ.Text) ^ 2 - 1)
-                    betaP = CDbl(txtQ.Text) ^ (2 / 3) * Math.Atan(Math.Sqrt(CDbl(txtQ.Text) ^ 2 - 1))
-                    betaP = If(gammaQ = 0, 1.0#, gammaQ / betaP)
+                    Dim betaP As Double = ChenIteration.EllipsoidShapeFactor(CDbl(txtQ.Text))
                     txtWirtzElipsoide.Text = Format(CDbl(txtfriccion.Text) / (betaP * Rwirtz * Math.PI * CDbl(txtViscosidad.Text)) * (10 ^ 10), "Standard")
 
                     'factor q<1

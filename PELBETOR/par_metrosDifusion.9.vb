@@ -835,10 +835,9 @@ Partial Public Class parámetrosDifusion
                             ' arctangent branch would compute 0/0, so L takes the sphere's value
                             ' 1. Values of q at or below 0 give NaN or infinities.
                             If CDbl(txtQ.Text) >= 1 Then
-                                L = Math.Sqrt(CDbl(txtQ.Text) ^ 2 - 1)
                                 ' Example: q = 2 gives sqrt(3) = 1.732 over 2^(2/3)·atan(1.732) =
                                 ' 1.587·1.0472 = 1.662, so L ≈ 1.042.
-                                L = If(L = 0, 1.0#, L / ((CDbl(txtQ.Text) ^ (2 / 3)) * Math.Atan(Math.Sqrt(CDbl(txtQ.Text) ^ 2 - 1))))
+                                L = ChenIteration.EllipsoidShapeFactor(CDbl(txtQ.Text))
 
                                 reeElipsoide = Format(reff / (L * factorC * Math.PI * ViscosidadTemperatura) * (10 ^ 10), "Standard") ' The molec. diffussion coeff.
                                 ' When q ≥ 1, a is ree divided by q^(1/3). Example: ree = 3, q = 2
