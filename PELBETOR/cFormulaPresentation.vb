@@ -32,8 +32,7 @@ Public Module FormulaPresentation
             Dim image = TryCast(resources.GetObject(member, System.Globalization.CultureInfo.CurrentUICulture), Image)
             ' Stripping ".Image" turns the resource key into the picture name, "PictureBox1",
             ' which is the form KindForPicture matches on.
-            If image IsNot Nothing Then images.Add(CType(image.Clone(), Image)) : kinds.Add(AppliedFormula.KindForPicture(member.Replace(".Image", "")))
-            If image IsNot Nothing Then image.Dispose()
+            If image IsNot Nothing Then images.Add(CType(image.Clone(), Image)) : kinds.Add(AppliedFormula.KindForPicture(member.Replace(".Image", ""))) : image.Dispose()
         Next
         Return New FormulaViewerWindow(images.ToArray(), "Relaciones del modelo", kinds.ToArray())
     End Function

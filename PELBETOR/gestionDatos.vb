@@ -366,8 +366,8 @@ Public Class gestionDatos
 
         '''''''''VUELCA EN zgcP_Sistema
         If (odtZg_Psistema.Rows.Count <> 0) Then
-            ' Only the row just dropped is walked; it adds one curve to the pane's existing curves.
-            For a As Integer = odtZg_Psistema.Rows.Count - 1 To odtZg_Psistema.Rows.Count - 1
+            ' Only the row just dropped adds a curve to the pane's existing curves.
+            Dim a As Integer = odtZg_Psistema.Rows.Count - 1
 
                 Dim listap As New PointPairList
 
@@ -408,7 +408,6 @@ Public Class gestionDatos
                     Recta.Line.Width = 1
                     Recta.Symbol.Fill = New Fill(Color.White)
                 End With
-            Next
         End If
 
         ' Axis Change:  The ZedGraphControl sets the max and min values of the Y
