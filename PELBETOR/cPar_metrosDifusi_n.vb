@@ -438,7 +438,7 @@ Partial Public Class parámetrosDifusion
         If bl_factorP = True Then
             ' The text is parsed as es-ES, so "2,5" becomes 2.5, and it is written back using the
             ' current culture.
-            txtP.Text = Convert.ToDouble(txtP.Text, System.Globalization.CultureInfo.CreateSpecificCulture("es-ES"))
+            txtP.Text = Convert.ToDouble(txtP.Text.Replace(".", ","), System.Globalization.CultureInfo.CreateSpecificCulture("es-ES"))
 
             'Referente a los tamaños obtenidos partiendo del ajuste de X frente Y
 

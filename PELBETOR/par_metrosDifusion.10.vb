@@ -645,10 +645,10 @@ Partial Public Class parámetrosDifusion
 
                             ' txtP is read as es-ES (comma as decimal separator) and written back
                             ' in the current culture on every row. The CType reads below use the
-                            ' current culture. A value with a decimal part keeps the same value
-                            ' from row to row only when the current culture uses the same
-                            ' separators as es-ES.
-                            txtP.Text = Convert.ToDouble(txtP.Text, System.Globalization.CultureInfo.CreateSpecificCulture("es-ES"))
+                            ' current culture. A point left by that write-back is read as the
+                            ' decimal mark, as the box's Validating handler turns it into a comma,
+                            ' so the value stays the same from row to row in any culture.
+                            txtP.Text = Convert.ToDouble(txtP.Text.Replace(".", ","), System.Globalization.CultureInfo.CreateSpecificCulture("es-ES"))
                             ' Cylinder factor from the ratio P: P4 = 0.312 + 0.565/P + 0.1/P², and
                             ' factor = (2P²/3)^(1/3) / (ln P + P4). Example: P = 2 gives P4 =
                             ' 0.6195 and factor 1.3867 / 1.3126 = 1.0565. P must be positive for
@@ -672,7 +672,7 @@ Partial Public Class parámetrosDifusion
 
                             ' Same es-ES read and current-culture write-back as txtP above,
                             ' repeated on every row.
-                            txtQ.Text = Convert.ToDouble(txtQ.Text, System.Globalization.CultureInfo.CreateSpecificCulture("es-ES"))
+                            txtQ.Text = Convert.ToDouble(txtQ.Text.Replace(".", ","), System.Globalization.CultureInfo.CreateSpecificCulture("es-ES"))
                             ' Q of 1 or more uses sqrt(Q² - 1) and the arctangent. Below 1 it uses
                             ' sqrt(1 - Q²) and ln((1 + sqrt(1 - Q²)) / Q), so Q must be positive.
                             If CType(txtQ.Text, Double) >= 1 Then
@@ -717,7 +717,7 @@ Partial Public Class parámetrosDifusion
 
                             ' P is printed after the es-ES read, in the current culture's number
                             ' format.
-                            cadena = Convert.ToDouble(txtP.Text, System.Globalization.CultureInfo.CreateSpecificCulture("es-ES"))
+                            cadena = Convert.ToDouble(txtP.Text.Replace(".", ","), System.Globalization.CultureInfo.CreateSpecificCulture("es-ES"))
                             inicio_alfinalizar = inicio_alfinalizar + 20 + 125 * longitud_cadena_AscI / 17
                             gfx.DrawString(cadena, tamaño_texto_dato_pequeño, XBrushes.Black, New XRect(inicio_alfinalizar, ypos, 50, 50), XStringFormats.TopLeft)
 
@@ -757,7 +757,7 @@ Partial Public Class parámetrosDifusion
                             gfx.DrawString(cadena, tamaño_texto_dato_pequeño, XBrushes.Black, New XRect(inicio_alfinalizar, ypos, 50, 50), XStringFormats.TopLeft)
                             longitud_cadena_AscI = cadena.Length - 1
 
-                            cadena = Convert.ToDouble(txtQ.Text, System.Globalization.CultureInfo.CreateSpecificCulture("es-ES"))
+                            cadena = Convert.ToDouble(txtQ.Text.Replace(".", ","), System.Globalization.CultureInfo.CreateSpecificCulture("es-ES"))
                             inicio_alfinalizar = inicio_alfinalizar + 20 + 125 * longitud_cadena_AscI / 17
                             gfx.DrawString(cadena, tamaño_texto_dato_pequeño, XBrushes.Black, New XRect(inicio_alfinalizar, ypos, 50, 50), XStringFormats.TopLeft)
 

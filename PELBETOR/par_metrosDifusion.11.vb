@@ -343,14 +343,14 @@ Partial Public Class parámetrosDifusion
                         Try
                             ' txtP and txtQ are read with es-ES conventions; if parsing fails, no
                             ' value is assigned by this step.
-                            gu_d_er_r0_esf = System.Convert.ToDouble(txtP.Text, _
+                            gu_d_er_r0_esf = System.Convert.ToDouble(txtP.Text.Replace(".", ","), _
                                                                         System.Globalization.CultureInfo _
                                                                         .CreateSpecificCulture("es-ES"))
 
                         Catch ex As Exception
                         End Try
                         Try
-                            gu_d_er_k0_esf = System.Convert.ToDouble(txtQ.Text, _
+                            gu_d_er_k0_esf = System.Convert.ToDouble(txtQ.Text.Replace(".", ","), _
                                                                         System.Globalization.CultureInfo _
                                                                         .CreateSpecificCulture("es-ES"))
                         Catch ex As Exception
@@ -606,7 +606,7 @@ Partial Public Class parámetrosDifusion
                     ' Reads the text as es-ES (comma decimal) and writes it back as the current
                     ' culture's text, so the CDbl calls below parse it in the current culture.
                     ' This changes the visible field.
-                    Me.txtP.Text = System.Convert.ToDouble(Me.txtP.Text, _
+                    Me.txtP.Text = System.Convert.ToDouble(Me.txtP.Text.Replace(".", ","), _
                                                         System.Globalization.CultureInfo _
                                                             .CreateSpecificCulture("es-ES"))
                     ' Example with p = 10: Qf2 = 0.312 + 0.0565 + 0.001 = 0.3695. Then res_ch =

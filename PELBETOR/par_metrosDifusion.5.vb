@@ -520,7 +520,7 @@ finBucle:   If seguir Then
         'Wirtz
 
 
-        txtQ.Text = Convert.ToDouble(txtQ.Text, CultureInfo.CreateSpecificCulture("es-ES"))
+        txtQ.Text = Convert.ToDouble(txtQ.Text.Replace(".", ","), CultureInfo.CreateSpecificCulture("es-ES"))
         ' bl_factorQ is set only by txtQ's Validating handler. Nothing is written to the ellipsoid
         ' boxes while it is False.
         If bl_factorQ = True Then

@@ -79,7 +79,7 @@ Partial Public Class parámetrosDifusion
 
             ' txtP is parsed with the es-ES culture and written back as text. The CDbl calls below
             ' then re-read it in the current culture.
-            txtP.Text = Convert.ToDouble(txtP.Text, System.Globalization.CultureInfo.CreateSpecificCulture("es-ES"))
+            txtP.Text = Convert.ToDouble(txtP.Text.Replace(".", ","), System.Globalization.CultureInfo.CreateSpecificCulture("es-ES"))
 
             ' This is the cylinder shape factor for axial ratio p: Beta = (2p²/3)^(1/3) / (ln p +
             ' 0.312 + 0.565/p + 0.1/p²). It needs p > 0.

@@ -795,8 +795,9 @@ Partial Public Class parámetrosDifusion
                             ' comma is the decimal mark. The box is then overwritten with the
                             ' result as current-culture text, and the CDbl(txtP.Text) calls that
                             ' follow read it with the current culture. This rewrite of the form
-                            ' control runs once for every peak in the loop.
-                            txtP.Text = CDbl(Convert.ToDouble(txtP.Text, System.Globalization.CultureInfo.CreateSpecificCulture("es-ES")))
+                            ' control runs once for every peak in the loop; a point left by the
+                            ' previous peak's rewrite is read as the decimal mark.
+                            txtP.Text = CDbl(Convert.ToDouble(txtP.Text.Replace(".", ","), System.Globalization.CultureInfo.CreateSpecificCulture("es-ES")))
                             ' qaux = 0.312 + 0.565/p + 0.1/p². Example: p = 2 gives 0.312 + 0.2825
                             ' + 0.025 = 0.6195.
                             Dim qaux As Double = 0.312 + (0.565 / CDbl(txtP.Text)) + (0.1 / (CDbl(txtP.Text) ^ 2))
@@ -824,7 +825,7 @@ Partial Public Class parámetrosDifusion
 
                             ' Same treatment as txtP. The q box is read with es-ES rules and
                             ' rewritten as current-culture text on every peak.
-                            txtQ.Text = CDbl(Convert.ToDouble(txtQ.Text, System.Globalization.CultureInfo.CreateSpecificCulture("es-ES")))
+                            txtQ.Text = CDbl(Convert.ToDouble(txtQ.Text.Replace(".", ","), System.Globalization.CultureInfo.CreateSpecificCulture("es-ES")))
                             Dim L As Double
                             Dim reeElipsoide As Double
                             Dim aElipsoide As Double
