@@ -44,6 +44,7 @@ Partial Public Class parámetrosDifusion
                 tabla_organizacion = solicitudesBBDD.Cargar_Usuario_where_idUsuario(id_usuario)
                 tabla_organizacion_final = solicitudesBBDD.Cargar_Organziaion_where_idOrganziacion(tabla_organizacion.Rows(0).Item(1))
                 'Aquí tenemos que añadir el logo a partir de la cadena binaria
+                Dim logoempresa As Bitmap = Nothing
                 Try
                     ' Column 14 of the organisation row holds the logo bytes. A database NULL, or
                     ' bytes that are not a valid image, throw here and only clear logotipo, so the
@@ -52,7 +53,10 @@ Partial Public Class parámetrosDifusion
                     If Not (data Is Nothing) Then
                         Using ms As New MemoryStream(data, 0, data.Length)
                             ms.Write(data, 0, data.Length)
-                            Dim logoempresa As Bitmap = Image.FromStream(ms, True)
+                            ' Copied out of the stream, which closes here, as the Excel report does.
+                            Using img = Image.FromStream(ms, True)
+                                logoempresa = New Bitmap(img)
+                            End Using
                         End Using
                     End If
                 Catch ex As Exception
@@ -111,6 +115,12 @@ Partial Public Class parámetrosDifusion
                     ypos = ypos + xpos
                     gfx.DrawString(cadena, tamaño_texto_dato, XBrushes.Black, New XRect(inicio, ypos, 50, 50), XStringFormats.TopLeft)
                 End If
+                ' The organisation logo sits right of the organisation lines, at the 154 × 115
+                ' pixels (115 × 86 points) that the Excel reports paste at F5.
+                If logotipo = True AndAlso logoempresa IsNot Nothing Then
+                    gfx.DrawImage(ToXImage(logoempresa), 400, 129, 115, 86)
+                End If
+                If logoempresa IsNot Nothing Then logoempresa.Dispose()
                 ' The Usuario label and the name share one line in 6-point type, and the name
                 ' starts 35 points right of the label.
                 If nombre = True Then
