@@ -280,10 +280,10 @@ Partial Public Class ajusteGrafica
                     Dim valorInicial As Integer
 
                     ' Sets the height of the first legend entry. With up to 9 selected it is 2200
-                    ' plus 100 per grid row, counting unselected rows too, so 5 rows give 2700.
-                    ' With more selected it is 3200.
+                    ' plus 100 per selected row, so 5 selected give 2700. With more selected it
+                    ' is 3200.
                     If ndatosSeleccionados <= 9 Then
-                        valorInicial = 2200 + (100 * dgvPuntos.Rows.Count)
+                        valorInicial = 2200 + (100 * ndatosSeleccionados)
                     Else
                         valorInicial = 3200
                     End If
