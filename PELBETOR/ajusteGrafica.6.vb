@@ -399,7 +399,12 @@ Partial Public Class ajusteGrafica
                             n = 1
                         End If
                     Next
-                    series.NewSeries()
+                    ' The series reads the used points just written, G2 in column B and
+                    ' Ln(I/Io) in column D, from the first point row f2 to f.
+                    Dim serie As Excel.Series = series.NewSeries()
+                    serie.Name = recta
+                    serie.XValues = oHoja.Range("B" & f2 & ":B" & f)
+                    serie.Values = oHoja.Range("D" & f2 & ":D" & f)
 
                 End If
             Next
