@@ -90,8 +90,9 @@ Public Class seleccionarCarpetas
    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
       Dim i As Integer
       ' Only a strictly increasing range is accepted, and equal numbers are rejected. With folders
-      ' 3, 5, 8, choosing 3 and 8 checks indices 0 to 2 inclusive.
-      If numero_carpeta_de(int_de) < numero_carpeta_de(int_hasta) Then
+      ' 3, 5, 8, choosing 3 and 8 checks indices 0 to 2 inclusive. A box cleared after a refusal
+      ' holds index -1 and is refused the same way.
+      If int_de >= 0 AndAlso int_hasta >= 0 AndAlso numero_carpeta_de(int_de) < numero_carpeta_de(int_hasta) Then
 
          'Marca desde el numero int_de hasta el numero int_hasta
          For i = 0 To chklbCarpetas.Items.Count - 1 Step 1
@@ -153,7 +154,7 @@ Public Class seleccionarCarpetas
 
    Private Sub btnAgregar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAgregar.Click
       Dim i As Integer
-      If numero_carpeta_de(int_de) < numero_carpeta_de(int_hasta) Then
+      If int_de >= 0 AndAlso int_hasta >= 0 AndAlso numero_carpeta_de(int_de) < numero_carpeta_de(int_hasta) Then
          'Marca desde el numero int_de hasta el numero int_hasta
          For i = 0 To chklbCarpetas.Items.Count - 1 Step 1
             If i >= int_de Then
