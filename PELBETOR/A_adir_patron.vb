@@ -41,7 +41,6 @@ Partial Public Class parámetrosDifusion
             Dim factorP As Double
             Dim factorQ As Double
             Dim factorA As Double
-            Dim DE As Double
             'PGSE O PGSTE
 
 
@@ -497,9 +496,9 @@ Partial Public Class parámetrosDifusion
                         T_DSTE_numero = 2 * (T_DSTE_numero + Dsomething)
 
                         ' Example: T 10, small delta 3 and gap 2 give 10 + 4 + 3 = 17 before the
-                        ' division.
+                        ' division by the reference's tauMayusculaPGSE, as in the other sequences.
                         factorA = T_DSTE_numero + (4 * DeltaMin_formagradiente / 3) + (3 * delta_entre_gradientes / 2)
-                        factorA = factorA / DE
+                        factorA = factorA / tauMayusculaPGSE
 
                         ' The measured value, cbxD.Text and txtm.Text are parsed with the es-ES
                         ' culture, as elsewhere.
