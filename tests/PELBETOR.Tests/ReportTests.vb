@@ -5,7 +5,7 @@ Public Class ReportTests
     Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
 
     ''' <summary>The fit window with the synthetic attenuation ln(I/Io) = -2.5·G², opened as LegacyReviewSession does.</summary>
-    Private Shared Function OpenFitWindow(folder As String) As PELBETOR.ajusteGrafica
+    Private Shared Function OpenFitWindow(folder As String, Optional lineCount As Integer = 1) As PELBETOR.ajusteGrafica
         Dim points As New PELBETOR.puntosaajustar()
         Dim lines As New PELBETOR.rectasaajustar()
         Dim folders As New PELBETOR.carpetasExperimento()
@@ -14,7 +14,9 @@ Public Class ReportTests
             points.añadir(i.ToString(), New PELBETOR.puntoajuste With {.X = 4.2, .Y = 1000000.0 * Math.Exp(-2.5 * g * g)})
             folders.añadir(i.ToString(), New PELBETOR.carpetasYAseleccionadas With {.Carpeta = "Experiment " & (i + 1), .Seleccionada = True})
         Next
-        lines.añadir("0", points)
+        For line = 0 To lineCount - 1
+            lines.añadir(line.ToString(), points)
+        Next
         Dim root = Path.Combine(folder, "synthetic-bruker")
         For acquisition As Integer = 1 To 8
             GetType(PELBETOR.LegacyReviewSession).GetMethod("WriteSpectrum", BindingFlags.Static Or BindingFlags.NonPublic).Invoke(Nothing, New Object() {Path.Combine(root, acquisition.ToString()), acquisition})
@@ -78,10 +80,43 @@ Public Class ReportTests
                 Assert.Contains(DirectCast(Member(diffusion, "txtElipsoidea"), TextBox).Text, ellipsoid)
                 Assert.Contains(DirectCast(Member(diffusion, "txtElipsoideb"), TextBox).Text, ellipsoid)
             End Using
+            ' Again on an English machine, with the organisation and its logo: P "2,5" and Q "1,5"
+            ' print 2.5 and 1.5 after the row's write-back, and the stored logo is one image more.
+            Dim images = ImageCount(report)
+            Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
+            Try
+                DirectCast(Member(diffusion, "txtP"), TextBox).Text = "2,5"
+                DirectCast(Member(diffusion, "txtQ"), TextBox).Text = "1,5"
+                Invoke(diffusion, "APDFToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+                options = Application.OpenForms.OfType(Of PELBETOR.opcionesInformeGraficapdf)().Last()
+                DirectCast(Member(options, "chkPuntos"), CheckBox).Checked = True
+                DirectCast(Member(options, "chkDifusion"), CheckBox).Checked = True
+                DirectCast(Member(options, "chkFTamaño"), CheckBox).Checked = True
+                DirectCast(Member(options, "chkDatosGrInvestigacion"), CheckBox).Checked = True
+                DirectCast(Member(options, "chkLogotipo"), CheckBox).Checked = True
+                DirectCast(Member(options, "btnAceptar"), Button).PerformClick()
+                Pump()
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+            Using pdftotext = Process.Start(New ProcessStartInfo("pdftotext", """" & report & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                Dim text = pdftotext.StandardOutput.ReadToEnd()
+                Assert.Matches("P:\s+2\.5\s", text)
+                Assert.Matches("Q:\s+1\.5\s", text)
+            End Using
+            Assert.Equal(images + 1, ImageCount(report))
         Finally
             fit.Close()
         End Try
     End Sub
+
+    ''' <summary>Pictures drawn in the PDF (pdfimages lists each one as "image", its transparency as "mask").</summary>
+    Private Shared Function ImageCount(pdf As String) As Integer
+        Using pdfimages = Process.Start(New ProcessStartInfo("pdfimages", "-list """ & pdf & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Return pdfimages.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.None).Count(Function(l) l.Split({" "c}, StringSplitOptions.RemoveEmptyEntries).ElementAtOrDefault(2) = "image")
+        End Using
+    End Function
 
     ''' <summary>Runs the action while a timer answers each modal window it opens: a file dialog is accepted, a message box closed; returns the message texts.</summary>
     Private Shared Function Answer(action As Action) As List(Of String)
@@ -130,8 +165,10 @@ Public Class ReportTests
     <Fact>
     Public Sub PostScriptExportFromTheFitWindowHoldsThePlot()
         Dim folder = NewDataFolder()
-        Dim fit = OpenFitWindow(folder)
+        Dim fit = OpenFitWindow(folder, 2)
         Try
+            ' The second line is hidden: the legend counts only the shown line.
+            DirectCast(Member(fit, "dgvPuntos"), DataGridView).Rows(1).Cells("Mostrar").Value = False
             Dim target = Path.Combine(folder, "ajuste.ps")
             DirectCast(Member(fit, "sfdExcel"), SaveFileDialog).FileName = target
             Assert.Empty(Answer(Sub() Invoke(fit, "APostScriptToolStripMenuItem_Click_1", Nothing, EventArgs.Empty)))
@@ -141,6 +178,7 @@ Public Class ReportTests
             Assert.Contains("120 2010 Pa 1800 -628 Pd Draw", postScript)
             Assert.Contains("132 2000 Pl", postScript)
             Assert.Contains("857 1748 Pl", postScript)
+            Assert.Contains("80 2300 translate", postScript)
         Finally
             fit.Close()
         End Try
@@ -166,7 +204,7 @@ Public Class ReportTests
     <Fact>
     Public Sub DiffusionExcelReportHoldsTheSlopeAndTheDiffusionCoefficient()
         Dim folder = NewDataFolder()
-        Dim fit = OpenFitWindow(folder)
+        Dim fit = OpenFitWindow(folder, 2)
         Dim diffusion = OpenDiffusionWindow(fit)
         Try
             Invoke(diffusion, "AExcelToolStripMenuItem_Click", Nothing, EventArgs.Empty)
@@ -183,6 +221,30 @@ Public Class ReportTests
             ' The sample's δ 2 ms and Δ 50 ms under their own headings.
             Assert.Contains(String.Join(vbTab, "δ", "", "Δ", "", "D1", "D16", "Temp") & Environment.NewLine & String.Join(vbTab, "2", "", "50", ""), sheet)
             Assert.Contains("Difusión: " & vbTab & Convert.ToString(DirectCast(Member(diffusion, "odtD_calculado"), DataTable).Rows(0)(2), CultureInfo.InvariantCulture), sheet)
+            ' Again on an English machine with the sizes: P "2,5" and Q "1,5" give both (equal) lines
+            ' the same cylinder and ellipsoid, though the first line's write-back left points in the boxes.
+            Dim before = Directory.GetFiles(Path.Combine(folder, "TEMP"), "Excel-*.tsv")
+            Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
+            Try
+                DirectCast(Member(diffusion, "txtP"), TextBox).Text = "2,5"
+                DirectCast(Member(diffusion, "txtQ"), TextBox).Text = "1,5"
+                DirectCast(Member(diffusion, "txtTemperatura"), TextBox).Text = "298.15"
+                Invoke(diffusion, "AExcelToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+                options = Application.OpenForms.OfType(Of PELBETOR.opcionesInformeDifusion)().Last()
+                DirectCast(Member(options, "chkFTamaño"), CheckBox).Checked = True
+                DirectCast(Member(options, "btnAceptar"), Button).PerformClick()
+                Pump()
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+            Dim rows = Directory.GetFiles(Path.Combine(folder, "TEMP"), "Excel-*.tsv").Except(before).SelectMany(AddressOf File.ReadAllLines).ToList()
+            For Each shape In {"Cilindro: ", "Elipsoide: "}
+                Dim sizes = rows.Where(Function(l) l.StartsWith(shape)).ToList()
+                Assert.Equal(2, sizes.Count)
+                Assert.DoesNotContain("Infinity", sizes(0))
+                Assert.Equal(sizes(0), sizes(1))
+            Next
         Finally
             fit.Close()
         End Try
