@@ -117,10 +117,10 @@ Partial Public Class parámetrosDifusion
                 End If
                 ' The organisation logo sits right of the organisation lines, at the 154 × 115
                 ' pixels (115 × 86 points) that the Excel reports paste at F5.
-                If logotipo = True AndAlso logoempresa IsNot Nothing Then
-                    gfx.DrawImage(ToXImage(logoempresa), 400, 129, 115, 86)
+                If logoempresa IsNot Nothing Then
+                    If logotipo = True Then gfx.DrawImage(ToXImage(logoempresa), 400, 129, 115, 86)
+                    logoempresa.Dispose()
                 End If
-                If logoempresa IsNot Nothing Then logoempresa.Dispose()
                 ' The Usuario label and the name share one line in 6-point type, and the name
                 ' starts 35 points right of the label.
                 If nombre = True Then
